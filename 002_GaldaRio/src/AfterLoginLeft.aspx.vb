@@ -45,8 +45,8 @@ Public Class AfterLoginLeft
                 End With
 
                 Me.trvRoot.ExpandLevel = 0
-                Me.trvRoot1.SELREVOTreeStyle = GarteRel.CI3Tree.enumTreeStyle.tsTreeStyle
-                Me.trvRoot1.SELREVOTreeSelectStyle = GarteRel.CI3Tree.enumTreeSelectStyle.tssMultiple
+                Me.trvRoot1.SELREVOTreeStyle = GarteRel.CI3Tree.enumTreeStyle.eTreeNormal
+                Me.trvRoot1.SELREVOTreeSelectStyle = GarteRel.CI3Tree.enumTreeSelectStyle.eTreeSelectExpand
             End If
 
 

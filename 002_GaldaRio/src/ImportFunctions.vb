@@ -101,7 +101,7 @@ Public Class ImportFunctions
                 sSelect = ""
                 sSelect = sSelect & "SELECT TemplateTableName "
                 sSelect = sSelect & "  FROM impImportTemplateName "
-                sSelect = sSelect & " WHERE ImportTemplateNameCode = " & .ToSQL(rsTemplateName, FieldTypes.Text)
+                sSelect = sSelect & " WHERE ImportTemplateNameCode = " & .ToSQL(rsTemplateName, FieldTypes.FTChar)
                 cmUBP = New OleDbCommand(sSelect, cnUBP)
                 daUBP = New OleDbDataAdapter(cmUBP)
                 dsUBP = New DataSet()
@@ -123,7 +123,7 @@ Public Class ImportFunctions
                 sSelect = ""
                 sSelect = sSelect & "SELECT COUNT(ImportTemplateDetailNum) "
                 sSelect = sSelect & "  FROM impImportTemplateDetail "
-                sSelect = sSelect & " WHERE ImportTemplateNameCode = " & .ToSQL(rsTemplateName, FieldTypes.Text)
+                sSelect = sSelect & " WHERE ImportTemplateNameCode = " & .ToSQL(rsTemplateName, FieldTypes.FTChar)
                 cmUBP = New OleDbCommand(sSelect, cnUBP)
                 daUBP = New OleDbDataAdapter(cmUBP)
                 dsUBP = New DataSet()
@@ -166,7 +166,7 @@ Public Class ImportFunctions
                 sSelect = sSelect & "       impImportTemplateDetail.IntegerValidationInd, "
                 sSelect = sSelect & "       impImportTemplateDetail.DateValidationInd "
                 sSelect = sSelect & "  FROM impImportTemplateDetail "
-                sSelect = sSelect & " WHERE impImportTemplateDetail.ImportTemplateNameCode = " & .ToSQL(rsTemplateName, FieldTypes.Text)
+                sSelect = sSelect & " WHERE impImportTemplateDetail.ImportTemplateNameCode = " & .ToSQL(rsTemplateName, FieldTypes.FTChar)
                 ' This order fixes both the column order of the CREATE TABLE and the order in
                 ' which each fixed-length line is sliced. Changing it shifts every field.
                 sSelect = sSelect & " ORDER BY impImportTemplateDetail.ImportTemplateDetailNum "

@@ -76,7 +76,7 @@ Public Class GaldaRioFunctions
         Dim objEncryptDecrypt As New cEncryptDecrypt
 
         On Error GoTo ErrHand
-        sEncryptionPhrase = "<ENCRYPTION_PHRASE>"
+        sEncryptionPhrase = "YOUR_SECRET_KEY"
         sURL = HttpContext.Current.Request.MapPath("_database/")
         sConnection = "Provider=Microsoft.Jet.OLEDB.4.0;"
         sConnection = sConnection & "Data Source = " & ConfigurationSettings.AppSettings("Database") & ";"
