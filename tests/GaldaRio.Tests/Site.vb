@@ -83,6 +83,18 @@ Public Class Browser
         Return Send(New Uri(New Uri(Address), sAction).ToString(), String.Join("&", oFields.Select(Function(f) f.Key & "=" & f.Value)))
     End Function
 
+    ' The name of a control on the grid row that shows sText: the Select link's postback target, or an input whose name ends with sEnd.
+    Public Function RowControl(ByVal sText As String, Optional ByVal sEnd As String = Nothing) As String
+        Dim sRow As String = Html.Split(New String() {"<tr"}, StringSplitOptions.None).First(Function(r) r.Contains(">" & sText & "<"))
+        If sEnd Is Nothing Then Return Regex.Match(sRow, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">Select<").Groups(1).Value
+        Return Regex.Match(sRow, "name=""([^""]+" & Regex.Escape(sEnd) & ")""").Groups(1).Value
+    End Function
+
+    ' Posts the Select link of the row that shows sText.
+    Public Function SelectRow(ByVal sText As String) As String
+        Return Post("__EVENTTARGET=" & RowControl(sText))
+    End Function
+
     Private Function Send(ByVal sUrl As String, ByVal sBody As String) As String
         Dim oRequest As HttpWebRequest = CType(WebRequest.Create(sUrl), HttpWebRequest)
         oRequest.CookieContainer = _oCookies
