@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds GaldaRio, makes its database from _database/GaldaRio.sql when it is missing, and serves the
-# site on http://127.0.0.1:8080/ until Ctrl-C, which stops what it started.
+# site on http://127.0.0.1:8080/ and the SMS provider stand-in on http://127.0.0.1:8081/ until Ctrl-C, which stops what it started.
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
 site="$here/002_GaldaRio/src"
@@ -14,6 +14,8 @@ pids=()
 trap 'kill "${pids[@]}" 2>/dev/null; wait' EXIT
 trap 'exit 0' INT TERM
 fastcgi-mono-server4 /applications=/:"$site" /socket=tcp:127.0.0.1:9000 > "$run/site.log" 2>&1 &
+pids+=($!)
+fastcgi-mono-server4 /applications=/:"$here/stubs/SmsGateway" /socket=tcp:127.0.0.1:9001 > "$run/gateway.log" 2>&1 &
 pids+=($!)
 nginx -p "$run" -c "$run/nginx.conf" -g 'daemon off;' &
 pids+=($!)

@@ -20,6 +20,7 @@ Public Class SetupTests
             AddAccount(oBrowser, "Acc" & i.ToString("00"))
         Next
         Assert.EndsWith("AccountBrowse.aspx", oBrowser.Address)
+        oBrowser.Post("grdAccount$ctl01$txtSearchAccountName=Acc", "grdAccount$ctl01$cmdSearch=Search")
         Assert.Contains(">Acc10<", oBrowser.Html)
         Assert.DoesNotContain(">Acc11<", oBrowser.Html)
         Dim sPage2 As String = Regex.Match(oBrowser.Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">2<").Groups(1).Value
@@ -29,7 +30,7 @@ Public Class SetupTests
         oBrowser.Post("grdAccount$ctl01$txtSearchAccountName=Acc1", "grdAccount$ctl01$cmdSearch=Search")
         Assert.Contains(">Acc10<", oBrowser.Html)
         Assert.DoesNotContain(">Acc09<", oBrowser.Html)
-        Assert.Contains(">Acc09<", oBrowser.Post("grdAccount$ctl01$cmdClearSearch=Clear"))
+        Assert.Contains(">Acc01<", oBrowser.Post("grdAccount$ctl01$cmdClearSearch=Clear"))
 
         oBrowser.SelectRow("Acc02")
         Assert.Contains("disabled=""disabled"" id=""txtAccountName""", oBrowser.Post("cmdView=View"))

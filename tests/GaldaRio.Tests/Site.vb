@@ -4,11 +4,13 @@ Public Class Site
 
     Public Shared ReadOnly Root As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../.."))
     Public Shared ReadOnly SiteFolder As String = IO.Path.Combine(Root, "002_GaldaRio/src")
+    Public Shared ReadOnly MessageFile As String = IO.Path.Combine(Root, "stubs/SmsGateway/App_Data/messages.txt")
     Public Const Url As String = "http://127.0.0.1:8080/"
     Private ReadOnly _oProcess As Process
 
     Public Sub New()
         IO.File.Delete(IO.Path.Combine(SiteFolder, "_database/GaldaRio.db"))
+        IO.File.Delete(MessageFile)
         _oProcess = Process.Start(New ProcessStartInfo("bash", "start.sh") With {.WorkingDirectory = Root, .UseShellExecute = False})
         Dim dStop As Date = Now.AddMinutes(3)
         Do
@@ -61,7 +63,7 @@ Public Class Browser
     Public Address As String
 
     Public Function [Get](ByVal sPage As String) As String
-        Return Send(New Uri(New Uri(Site.Url), sPage).ToString(), Nothing)
+        Return Send(New Uri(New Uri(Site.Url), sPage).ToString(), Nothing, Nothing)
     End Function
 
     Public Function SignIn(ByVal sUser As String, ByVal sPassword As String) As String
@@ -69,18 +71,52 @@ Public Class Browser
         Return Post("cmdLogin=Sign+in", "txtUserName=" & sUser, "txtPassword=" & Uri.EscapeDataString(sPassword))
     End Function
 
-    ' Posts the current page back with its hidden fields, each "name=value" given replacing or adding one.
+    ' Posts the current page back with the fields a browser would post, each "name=value" given (URL-encoded) replacing or adding one.
     Public Function Post(ParamArray aFields As String()) As String
+        Dim sBody As String = String.Join("&", Fields(aFields).Select(Function(f) Uri.EscapeDataString(f.Key) & "=" & Uri.EscapeDataString(f.Value)))
+        Return Send(FormAction(), Text.Encoding.UTF8.GetBytes(sBody), "application/x-www-form-urlencoded")
+    End Function
+
+    ' Posts the current page back as multipart/form-data, with the file sPath in the input sFileField.
+    Public Function PostFile(ByVal sFileField As String, ByVal sPath As String, ParamArray aFields As String()) As String
+        Dim sBoundary As String = "----GaldaRioTest" & Guid.NewGuid().ToString("N")
+        Dim oBody As New IO.MemoryStream
+        Dim Write = Sub(sText As String)
+                        Dim aText As Byte() = Text.Encoding.UTF8.GetBytes(sText)
+                        oBody.Write(aText, 0, aText.Length)
+                    End Sub
+        For Each oField As KeyValuePair(Of String, String) In Fields(aFields)
+            Write("--" & sBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & oField.Key & """" & vbCrLf & vbCrLf & oField.Value & vbCrLf)
+        Next
+        Write("--" & sBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & sFileField & """; filename=""" & IO.Path.GetFileName(sPath) & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+        Dim aFile As Byte() = IO.File.ReadAllBytes(sPath)
+        oBody.Write(aFile, 0, aFile.Length)
+        Write(vbCrLf & "--" & sBoundary & "--" & vbCrLf)
+        Return Send(FormAction(), oBody.ToArray(), "multipart/form-data; boundary=" & sBoundary)
+    End Function
+
+    Private Function Fields(ByVal aFields As String()) As Dictionary(Of String, String)
         Dim oFields As New Dictionary(Of String, String)
-        For Each oMatch As Match In Regex.Matches(Html, "<input type=""hidden"" name=""([^""]+)""[^>]*? value=""([^""]*)""")
-            oFields(oMatch.Groups(1).Value) = Uri.EscapeDataString(WebUtility.HtmlDecode(oMatch.Groups(2).Value))
+        ' As a browser posts them: hidden and text inputs that are not disabled, and selected options.
+        For Each oInput As Match In Regex.Matches(Html, "<input [^>]*>")
+            Dim sType As String = Regex.Match(oInput.Value, " type=""([^""]*)""").Groups(1).Value
+            Dim sName As String = Regex.Match(oInput.Value, " name=""([^""]*)""").Groups(1).Value
+            If (sType = "hidden" OrElse sType = "text") AndAlso sName <> "" AndAlso Not oInput.Value.Contains("disabled=") Then
+                oFields(sName) = WebUtility.HtmlDecode(Regex.Match(oInput.Value, " value=""([^""]*)""").Groups(1).Value)
+            End If
+        Next
+        For Each oSelect As Match In Regex.Matches(Html, "<select name=""([^""]+)""(?:(?!</select>)[\s\S])*?<option selected=""selected"" value=""([^""]*)""")
+            oFields(oSelect.Groups(1).Value) = WebUtility.HtmlDecode(oSelect.Groups(2).Value)
         Next
         For Each sField As String In aFields
             Dim iEquals As Integer = sField.IndexOf("="c)
-            oFields(Uri.EscapeDataString(sField.Substring(0, iEquals))) = sField.Substring(iEquals + 1)
+            oFields(sField.Substring(0, iEquals)) = Uri.UnescapeDataString(sField.Substring(iEquals + 1))
         Next
-        Dim sAction As String = WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
-        Return Send(New Uri(New Uri(Address), sAction).ToString(), String.Join("&", oFields.Select(Function(f) f.Key & "=" & f.Value)))
+        Return oFields
+    End Function
+
+    Private Function FormAction() As String
+        Return New Uri(New Uri(Address), WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)).ToString()
     End Function
 
     ' The name of a control on the grid row that shows sText: the Select link's postback target, or an input whose name ends with sEnd.
@@ -95,14 +131,13 @@ Public Class Browser
         Return Post("__EVENTTARGET=" & RowControl(sText))
     End Function
 
-    Private Function Send(ByVal sUrl As String, ByVal sBody As String) As String
+    Private Function Send(ByVal sUrl As String, ByVal aBody As Byte(), ByVal sContentType As String) As String
         Dim oRequest As HttpWebRequest = CType(WebRequest.Create(sUrl), HttpWebRequest)
         oRequest.CookieContainer = _oCookies
         oRequest.Proxy = Nothing
-        If sBody IsNot Nothing Then
+        If aBody IsNot Nothing Then
             oRequest.Method = "POST"
-            oRequest.ContentType = "application/x-www-form-urlencoded"
-            Dim aBody As Byte() = Text.Encoding.UTF8.GetBytes(sBody)
+            oRequest.ContentType = sContentType
             oRequest.GetRequestStream().Write(aBody, 0, aBody.Length)
         End If
         Dim oResponse As HttpWebResponse

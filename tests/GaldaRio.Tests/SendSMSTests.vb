@@ -1,0 +1,95 @@
+<Collection("Site")>
+Public Class SendSMSTests
+
+    ' A user with one account of the provider, signed in.
+    Private Shared Function UserWithAccount(ByVal sUser As String, ByVal sAccount As String) As Browser
+        Dim sID As String = Site.AddUser(sUser, "Pass1", True)
+        Site.Sql("INSERT INTO Account (AccountName) VALUES ('" & sAccount & "'); INSERT INTO SecurityUserAccount (SecurityUserID, AccountName) VALUES (" & sID & ", '" & sAccount & "');")
+        Dim oBrowser As New Browser
+        oBrowser.SignIn(sUser, "Pass1")
+        Return oBrowser
+    End Function
+
+    Private Shared Function ProviderHolds(ByVal sLine As String) As Boolean
+        Return IO.File.Exists(Site.MessageFile) AndAlso IO.File.ReadAllText(Site.MessageFile).Contains(sLine)
+    End Function
+
+    ' Follows PleaseWait's refreshes until it goes on.
+    Private Shared Sub WaitForTask(ByVal oBrowser As Browser)
+        For i As Integer = 1 To 30
+            If Not oBrowser.Address.Contains("PleaseWait.aspx") Then Exit Sub
+            Threading.Thread.Sleep(1000)
+            oBrowser.Get(oBrowser.Address)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SingleSMSSentWithCreditsShown()
+        Dim oBrowser As Browser = UserWithAccount("single", "SingleAcc")
+        Assert.Contains(">SingleAcc<", oBrowser.Get("SendSingleSMS.aspx"))
+        Assert.Contains("value=""OK: 100""", oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=SingleAcc"))
+        oBrowser.Post("txtCellNumber=0821234567", "txtOriginator=Shop", "txtMessage=Hello there", "cmdSendSMS=Send")
+        Assert.Contains("value=""OK""", oBrowser.Html)
+        Assert.Contains("value=""OK: 99""", oBrowser.Html)
+        Assert.True(ProviderHolds("SingleAcc@pelrotia" & vbTab & "Shop" & vbTab & "27821234567" & vbTab & "Hello there"))
+    End Sub
+
+    <Fact>
+    Public Sub SingleSMSWithoutAccountIsStoppedAndWithoutCreditShowsTheProviderError()
+        Dim oBrowser As Browser = UserWithAccount("broke", "BrokeAcc")
+        oBrowser.Get("SendSingleSMS.aspx")
+        Assert.Contains("Please choose an account", oBrowser.Post("txtCellNumber=0821234567", "txtOriginator=Shop", "txtMessage=Unsent", "cmdSendSMS=Send"))
+        Assert.False(ProviderHolds("Unsent"))
+
+        IO.File.AppendAllText(Site.MessageFile, String.Concat(Enumerable.Repeat("0" & vbTab & "BrokeAcc@pelrotia" & vbTab & "x" & vbTab & "x" & vbTab & "old" & vbTab & "2020-01-01 00:00:00" & vbLf, 100)))
+        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=BrokeAcc")
+        oBrowser.Post("txtCellNumber=0821234567", "txtOriginator=Shop", "txtMessage=No credit", "cmdSendSMS=Send")
+        Assert.Contains("no credits left", oBrowser.Html)
+        Assert.False(ProviderHolds("No credit"))
+    End Sub
+
+    <Fact>
+    Public Sub BulkSMSUploadedListedAndSent()
+        Dim oBrowser As Browser = UserWithAccount("bulk", "BulkAcc")
+        oBrowser.Get("SendBulkSMS.aspx")
+        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=BulkAcc")
+        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, "tests/GaldaRio.Tests/data/contacts.xls"), "txtOriginator=Bulk", "txtSheetName=Sheet1", "txtSheetRange=A1:B3", "cmdUploadFile=Upload")
+        Assert.Contains("PleaseWait.aspx", oBrowser.Address)
+        Assert.Contains("ProgressBarScreen.aspx", oBrowser.Html)
+        WaitForTask(oBrowser)
+        Assert.Contains("SMSBrowse.aspx?AccountName=BulkAcc", oBrowser.Address)
+        Assert.Contains(">0831234567<", oBrowser.Html)
+        Assert.Contains(">Hello three<", oBrowser.Html)
+        Assert.Contains(">No<", oBrowser.Html)
+
+        oBrowser.Post("cmdSendSMS=Send SMS")
+        WaitForTask(oBrowser)
+        Assert.Contains("SMSBrowse.aspx?AccountName=BulkAcc", oBrowser.Address)
+        Assert.DoesNotContain(">Hello one<", oBrowser.Html)
+        Assert.Equal("0", Site.Sql("SELECT COUNT(*) FROM SMS WHERE AccountName = 'BulkAcc' AND SMSSentInd = 0;"))
+        Assert.True(ProviderHolds("BulkAcc@pelrotia" & vbTab & "Bulk" & vbTab & "27841234567" & vbTab & "Hello three"))
+        Assert.Contains("SendBulkSMS.aspx", oBrowser.Post("cmdCancel=Cancel") & oBrowser.Address)
+    End Sub
+
+    <Fact>
+    Public Sub BulkSMSFromCsvWithARangeThatCutsRows()
+        Dim oBrowser As Browser = UserWithAccount("csvbulk", "CsvAcc")
+        oBrowser.Get("SendBulkSMS.aspx")
+        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=CsvAcc")
+        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, "tests/GaldaRio.Tests/data/contacts.csv"), "txtOriginator=Csv", "txtSheetName=Sheet1", "txtSheetRange=A1:B1", "cmdUploadFile=Upload")
+        WaitForTask(oBrowser)
+        Assert.Contains(">Csv one<", oBrowser.Html)
+        Assert.DoesNotContain(">Csv two<", oBrowser.Html)
+    End Sub
+
+    <Fact>
+    Public Sub BulkSMSRefusesAnotherFileType()
+        Dim oBrowser As Browser = UserWithAccount("txtbulk", "TxtAcc")
+        oBrowser.Get("SendBulkSMS.aspx")
+        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=TxtAcc")
+        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, "README.md"), "txtOriginator=Txt", "txtSheetName=Sheet1", "txtSheetRange=A1:B3", "cmdUploadFile=Upload")
+        Assert.Contains("Invalid FILE TYPE!", oBrowser.Html)
+        Assert.EndsWith("SendBulkSMS.aspx", oBrowser.Address)
+    End Sub
+
+End Class
