@@ -6,9 +6,7 @@ Public Class ReportTests
     Private Shared Function UserWith(ByVal sUser As String, ByVal sSQL As String) As Browser
         Dim sID As String = Site.AddUser(sUser, "Pass1", True)
         Site.Sql(sSQL.Replace("@ID", sID))
-        Dim oBrowser As New Browser
-        oBrowser.SignIn(sUser, "Pass1")
-        Return oBrowser
+        Return Browser.SignedIn(sUser, "Pass1")
     End Function
 
     ' Chooses the account and dates on a criteria page and follows PleaseWait to the report.

@@ -5,9 +5,7 @@ Public Class SendSMSTests
     Private Shared Function UserWithAccount(ByVal sUser As String, ByVal sAccount As String) As Browser
         Dim sID As String = Site.AddUser(sUser, "Pass1", True)
         Site.Sql("INSERT INTO Account (AccountName) VALUES ('" & sAccount & "'); INSERT INTO SecurityUserAccount (SecurityUserID, AccountName) VALUES (" & sID & ", '" & sAccount & "');")
-        Dim oBrowser As New Browser
-        oBrowser.SignIn(sUser, "Pass1")
-        Return oBrowser
+        Return Browser.SignedIn(sUser, "Pass1")
     End Function
 
     Private Shared Function ProviderHolds(ByVal sLine As String) As Boolean
@@ -21,6 +19,13 @@ Public Class SendSMSTests
             Threading.Thread.Sleep(1000)
             oBrowser.Get(oBrowser.Address)
         Next
+    End Sub
+
+    ' Chooses the account on Bulk SMS and uploads the file with the sheet range.
+    Private Shared Sub Upload(ByVal oBrowser As Browser, ByVal sAccount As String, ByVal sFile As String, ByVal sSheetRange As String)
+        oBrowser.Get("SendBulkSMS.aspx")
+        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=" & sAccount)
+        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, sFile), "txtOriginator=Bulk", "txtSheetName=Sheet1", "txtSheetRange=" & sSheetRange, "cmdUploadFile=Upload")
     End Sub
 
     <Fact>
@@ -51,9 +56,7 @@ Public Class SendSMSTests
     <Fact>
     Public Sub BulkSMSUploadedListedAndSent()
         Dim oBrowser As Browser = UserWithAccount("bulk", "BulkAcc")
-        oBrowser.Get("SendBulkSMS.aspx")
-        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=BulkAcc")
-        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, "tests/GaldaRio.Tests/data/contacts.xls"), "txtOriginator=Bulk", "txtSheetName=Sheet1", "txtSheetRange=A1:B3", "cmdUploadFile=Upload")
+        Upload(oBrowser, "BulkAcc", "tests/GaldaRio.Tests/data/contacts.xls", "A1:B3")
         Assert.Contains("PleaseWait.aspx", oBrowser.Address)
         Assert.Contains("ProgressBarScreen.aspx", oBrowser.Html)
         WaitForTask(oBrowser)
@@ -74,9 +77,7 @@ Public Class SendSMSTests
     <Fact>
     Public Sub BulkSMSFromCsvWithARangeThatCutsRows()
         Dim oBrowser As Browser = UserWithAccount("csvbulk", "CsvAcc")
-        oBrowser.Get("SendBulkSMS.aspx")
-        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=CsvAcc")
-        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, "tests/GaldaRio.Tests/data/contacts.csv"), "txtOriginator=Csv", "txtSheetName=Sheet1", "txtSheetRange=A1:B1", "cmdUploadFile=Upload")
+        Upload(oBrowser, "CsvAcc", "tests/GaldaRio.Tests/data/contacts.csv", "A1:B1")
         WaitForTask(oBrowser)
         Assert.Contains(">Csv one<", oBrowser.Html)
         Assert.DoesNotContain(">Csv two<", oBrowser.Html)
@@ -85,9 +86,7 @@ Public Class SendSMSTests
     <Fact>
     Public Sub BulkSMSRefusesAnotherFileType()
         Dim oBrowser As Browser = UserWithAccount("txtbulk", "TxtAcc")
-        oBrowser.Get("SendBulkSMS.aspx")
-        oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=TxtAcc")
-        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, "README.md"), "txtOriginator=Txt", "txtSheetName=Sheet1", "txtSheetRange=A1:B3", "cmdUploadFile=Upload")
+        Upload(oBrowser, "TxtAcc", "README.md", "A1:B3")
         Assert.Contains("Invalid FILE TYPE!", oBrowser.Html)
         Assert.EndsWith("SendBulkSMS.aspx", oBrowser.Address)
     End Sub

@@ -1,12 +1,6 @@
 <Collection("Site")>
 Public Class SetupTests
 
-    Private Shared Function Admin() As Browser
-        Dim oBrowser As New Browser
-        oBrowser.SignIn("ADMINUSER", "Gald@Rio1")
-        Return oBrowser
-    End Function
-
     Private Shared Sub AddAccount(ByVal oBrowser As Browser, ByVal sName As String)
         oBrowser.Get("AccountBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
@@ -15,7 +9,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub AccountsListSearchPageViewChangeAddDelete()
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         For i As Integer = 1 To 11
             AddAccount(oBrowser, "Acc" & i.ToString("00"))
         Next
@@ -48,7 +42,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub AccountWithEmptyNameIsStoppedByTheValidator()
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         Dim sCount As String = Site.Sql("SELECT COUNT(*) FROM Account;")
         oBrowser.Get("AccountBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
@@ -58,7 +52,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub TwoWayAccountsSavedShownAndSearchedByEachBox()
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("TwoWayAccountBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
         oBrowser.Post("txtTwoWayAccountName=TwoA", "txtInboundURL=in.example", "txtVodacomNumber=0821110000", "txtMTNNumber=0832220000", "txtCellCNumber=0843330000", "txtOutboundURL=out.example", "txtOutboundEmail=a@out.example", "cmdOk=OK")
@@ -80,7 +74,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub UserAddedSignsInAndNotOnceInactive()
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("SecurityUserBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
         oBrowser.Post("txtSecurityUserName=newbie", "txtSecurityUserLongName=New Bie", "txtSecurityUserWord=Newbie1", "txtSecurityUserEmailAddress=n@b.example", "txtSecurityUserCellNumber=0820000000", "chkIsActive=on", "cmdOk=OK")
@@ -101,8 +95,7 @@ Public Class SetupTests
     <Fact>
     Public Sub ChangeOwnPasswordNeedsTheRightOldOne()
         Site.AddUser("changer", "Old1", True)
-        Dim oBrowser As New Browser
-        oBrowser.SignIn("changer", "Old1")
+        Dim oBrowser As Browser = Browser.SignedIn("changer", "Old1")
         oBrowser.Get("SecurityUserChangePassword.aspx?SecurityUserID=0")
         Assert.Contains("value=""changer""", oBrowser.Html)
         Assert.Contains("old password is incorrect", oBrowser.Post("txtSecurityUserOldWord=Wrong", "txtSecurityUserNewWord=New1", "cmdOk=OK"))

@@ -66,6 +66,13 @@ Public Class Browser
         Return Send(New Uri(New Uri(Site.Url), sPage).ToString(), Nothing, Nothing)
     End Function
 
+    ' A new browser signed in as sUser.
+    Public Shared Function SignedIn(Optional ByVal sUser As String = "ADMINUSER", Optional ByVal sPassword As String = "Gald@Rio1") As Browser
+        Dim oBrowser As New Browser
+        oBrowser.SignIn(sUser, sPassword)
+        Return oBrowser
+    End Function
+
     Public Function SignIn(ByVal sUser As String, ByVal sPassword As String) As String
         [Get]("Login.aspx")
         Return Post("cmdLogin=Sign+in", "txtUserName=" & sUser, "txtPassword=" & Uri.EscapeDataString(sPassword))

@@ -1,15 +1,9 @@
 <Collection("Site")>
 Public Class ThirdPartyAndFeedbackTests
 
-    Private Shared Function Admin() As Browser
-        Dim oBrowser As New Browser
-        oBrowser.SignIn("ADMINUSER", "Gald@Rio1")
-        Return oBrowser
-    End Function
-
     <Fact>
     Public Sub ThirdPartySMSSentQueriedAndCounted()
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("ThirdPartySMS.aspx")
         oBrowser.Post("txtApiID=3456", "txtUserName=third", "cmdCredits=Credits")
         Assert.Matches("<span id=""lblResult"">100</span>", oBrowser.Html)
@@ -29,7 +23,7 @@ Public Class ThirdPartyAndFeedbackTests
     <Fact>
     Public Sub FeedbackMailedWithTheUsersNameAndFailsWithMailDown()
         Dim sMailLog As String = IO.Path.Combine(Site.Root, ".run/mail.log")
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("Feedback.aspx?EmailResult=0")
         oBrowser.Post("txtMessage=Lovely site", "cmdSend=Send")
         Assert.EndsWith("EmailResult=1", oBrowser.Address)

@@ -1,12 +1,6 @@
 <Collection("Site")>
 Public Class UserAccountTests
 
-    Private Shared Function Admin() As Browser
-        Dim oBrowser As New Browser
-        oBrowser.SignIn("ADMINUSER", "Gald@Rio1")
-        Return oBrowser
-    End Function
-
     ' A user with a two-digit id, so StripHyphen's reading of "ID - Name" is seen whole.
     Private Shared Function AddUser(ByVal sName As String, ByVal nID As Integer) As String
         Site.Sql("UPDATE SecurityUser SET SecurityUserID = " & nID & " WHERE SecurityUserID = " & Site.AddUser(sName, "Pass1", True) & ";")
@@ -17,7 +11,7 @@ Public Class UserAccountTests
     Public Sub UserAccountsLinkedThroughTheLookupListedAndDeleted()
         Site.Sql("INSERT INTO Account (AccountName) VALUES ('UaOne'); INSERT INTO Account (AccountName) VALUES ('UaTwo');")
         Dim sUser As String = AddUser("uauser", 42)
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("SecurityUserAccountBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
         oBrowser.Post("lbAccountList=UaOne", "cmdSelectAccount=%3E")
@@ -44,7 +38,7 @@ Public Class UserAccountTests
     <Fact>
     Public Sub UserAccountWithoutUserIsStoppedByTheValidator()
         Site.Sql("INSERT INTO Account (AccountName) VALUES ('UaLone');")
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("SecurityUserAccountBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
         oBrowser.Post("lbAccountList=UaLone", "cmdSelectAccount=%3E")
@@ -56,7 +50,7 @@ Public Class UserAccountTests
     Public Sub TwoWayUserAccountsShownInTheUsersTwoWayAccountSetup()
         Site.Sql("INSERT INTO TwoWayAccount (TwoWayAccountName, InboundURL, VodacomNumber, MTNNumber, CellCNumber, OutboundURL, OutboundEmail) VALUES ('TwSetup', 'in', '0821', '0832', '0843', 'http://out.example', 'o@out.example');")
         Dim sUser As String = AddUser("twuser", 43)
-        Dim oBrowser As Browser = Admin()
+        Dim oBrowser As Browser = Browser.SignedIn()
         oBrowser.Get("SecurityUserTwoWayAccountBrowse.aspx")
         oBrowser.Post("cmdAdd=Add")
         oBrowser.Post("lbAccountList=TwSetup", "cmdSelectAccount=%3E")
