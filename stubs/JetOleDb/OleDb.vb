@@ -13,7 +13,12 @@ Public Module OleDb
         Implements IDisposable
 
         Friend Inner As SqliteConnection
-        Private Shared _bFunctionsRegistered As Boolean
+
+        ' Jet's STR and FORMAT, for every connection opened after this.
+        Shared Sub New()
+            SqliteFunction.RegisterFunction(GetType(JetStr))
+            SqliteFunction.RegisterFunction(GetType(JetFormat))
+        End Sub
 
         Public Sub New()
         End Sub
@@ -38,11 +43,6 @@ Public Module OleDb
         End Property
 
         Public Sub Open()
-            If Not _bFunctionsRegistered Then
-                SqliteFunction.RegisterFunction(GetType(JetStr))
-                SqliteFunction.RegisterFunction(GetType(JetFormat))
-                _bFunctionsRegistered = True
-            End If
             Inner.Open()
         End Sub
 
@@ -121,7 +121,10 @@ Public Module OleDb
                 sCode = Regex.Replace(sCode, "\bNow\b(?!\s*\()", "datetime('now','localtime')", RegexOptions.IgnoreCase)
                 If i > 0 Then sCode = Regex.Replace(sCode, "^\s*\+", " ||")
                 If i < aParts.Count - 1 Then sCode = Regex.Replace(sCode, "\+\s*$", "|| ")
-                sCode = Regex.Replace(sCode, "\?", Function(m) "@p" & Threading.Interlocked.Increment(iMarker))
+                sCode = Regex.Replace(sCode, "\?", Function(m)
+                                                       iMarker += 1
+                                                       Return "@p" & iMarker
+                                                   End Function)
                 aParts(i) = sCode
             Next
             oCommand.CommandText = String.Join("", aParts)

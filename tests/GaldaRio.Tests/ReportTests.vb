@@ -14,11 +14,7 @@ Public Class ReportTests
         oBrowser.Get(sPage)
         oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=" & sAccount)
         oBrowser.Post("txtFromDate=" & Uri.EscapeDataString(Today), "txtToDate=" & Uri.EscapeDataString(Today), sButton & "=Get list")
-        For i As Integer = 1 To 30
-            If Not oBrowser.Address.Contains("PleaseWait.aspx") Then Exit For
-            Threading.Thread.Sleep(1000)
-            oBrowser.Get(oBrowser.Address)
-        Next
+        oBrowser.WaitForTask()
         Return oBrowser.Html
     End Function
 

@@ -12,15 +12,6 @@ Public Class SendSMSTests
         Return IO.File.Exists(Site.MessageFile) AndAlso IO.File.ReadAllText(Site.MessageFile).Contains(sLine)
     End Function
 
-    ' Follows PleaseWait's refreshes until it goes on.
-    Private Shared Sub WaitForTask(ByVal oBrowser As Browser)
-        For i As Integer = 1 To 30
-            If Not oBrowser.Address.Contains("PleaseWait.aspx") Then Exit Sub
-            Threading.Thread.Sleep(1000)
-            oBrowser.Get(oBrowser.Address)
-        Next
-    End Sub
-
     ' Chooses the account on Bulk SMS and uploads the file with the sheet range.
     Private Shared Sub Upload(ByVal oBrowser As Browser, ByVal sAccount As String, ByVal sFile As String, ByVal sSheetRange As String)
         oBrowser.Get("SendBulkSMS.aspx")
@@ -59,14 +50,14 @@ Public Class SendSMSTests
         Upload(oBrowser, "BulkAcc", "tests/GaldaRio.Tests/data/contacts.xls", "A1:B3")
         Assert.Contains("PleaseWait.aspx", oBrowser.Address)
         Assert.Contains("ProgressBarScreen.aspx", oBrowser.Html)
-        WaitForTask(oBrowser)
+        oBrowser.WaitForTask()
         Assert.Contains("SMSBrowse.aspx?AccountName=BulkAcc", oBrowser.Address)
         Assert.Contains(">0831234567<", oBrowser.Html)
         Assert.Contains(">Hello three<", oBrowser.Html)
         Assert.Contains(">No<", oBrowser.Html)
 
         oBrowser.Post("cmdSendSMS=Send SMS")
-        WaitForTask(oBrowser)
+        oBrowser.WaitForTask()
         Assert.Contains("SMSBrowse.aspx?AccountName=BulkAcc", oBrowser.Address)
         Assert.DoesNotContain(">Hello one<", oBrowser.Html)
         Assert.Equal("0", Site.Sql("SELECT COUNT(*) FROM SMS WHERE AccountName = 'BulkAcc' AND SMSSentInd = 0;"))
@@ -78,7 +69,7 @@ Public Class SendSMSTests
     Public Sub BulkSMSFromCsvWithARangeThatCutsRows()
         Dim oBrowser As Browser = UserWithAccount("csvbulk", "CsvAcc")
         Upload(oBrowser, "CsvAcc", "tests/GaldaRio.Tests/data/contacts.csv", "A1:B1")
-        WaitForTask(oBrowser)
+        oBrowser.WaitForTask()
         Assert.Contains(">Csv one<", oBrowser.Html)
         Assert.DoesNotContain(">Csv two<", oBrowser.Html)
     End Sub

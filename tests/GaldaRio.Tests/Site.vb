@@ -126,6 +126,15 @@ Public Class Browser
         Return New Uri(New Uri(Address), WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)).ToString()
     End Function
 
+    ' Follows PleaseWait's refreshes until it goes on.
+    Public Sub WaitForTask()
+        For i As Integer = 1 To 30
+            If Not Address.Contains("PleaseWait.aspx") Then Exit Sub
+            Threading.Thread.Sleep(1000)
+            [Get](Address)
+        Next
+    End Sub
+
     ' The name of a control on the grid row that shows sText: the Select link's postback target, or an input whose name ends with sEnd.
     Public Function RowControl(ByVal sText As String, Optional ByVal sEnd As String = Nothing) As String
         Dim sRow As String = Html.Split(New String() {"<tr"}, StringSplitOptions.None).First(Function(r) r.Contains(">" & sText & "<"))
