@@ -13,7 +13,7 @@
       <tr><td>Cell number</td><td><asp:TextBox id="txtCellNumber" runat="server" MaxLength="10" />
         <asp:RequiredFieldValidator id="reqCellNumber" runat="server" ControlToValidate="txtCellNumber" ErrorMessage="Cell number is required">*</asp:RequiredFieldValidator></td></tr>
       <tr><td>Originator</td><td><asp:TextBox id="txtOriginator" runat="server" MaxLength="11" /></td></tr>
-      <tr><td>Message</td><td><asp:TextBox id="txtMessage" runat="server" TextMode="MultiLine" Rows="4" Columns="40" /></td></tr>
+      <tr><td><asp:Label id="lblMessage" runat="server" Text="Message" /></td><td><asp:TextBox id="txtMessage" runat="server" TextMode="MultiLine" Rows="4" Columns="40" /></td></tr>
       <tr><td>Message id</td><td><asp:TextBox id="txtMessageID" runat="server" /></td></tr>
       <tr><td></td><td><asp:Button id="cmdSend" runat="server" Text="Send" />
         <asp:Button id="cmdQuery" runat="server" Text="Query" CausesValidation="False" />
