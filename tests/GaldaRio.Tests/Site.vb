@@ -61,6 +61,8 @@ Public Class Browser
     Private ReadOnly _oCookies As New CookieContainer
     Public Html As String
     Public Address As String
+    ' The charset the last page declared, in which a browser posts the form back.
+    Private _oEncoding As Text.Encoding = Text.Encoding.UTF8
 
     Public Function [Get](ByVal sPage As String) As String
         Return Send(New Uri(New Uri(Site.Url), sPage).ToString(), Nothing, Nothing)
@@ -80,8 +82,8 @@ Public Class Browser
 
     ' Posts the current page back with the fields a browser would post, each "name=value" given (URL-encoded) replacing or adding one.
     Public Function Post(ParamArray aFields As String()) As String
-        Dim sBody As String = String.Join("&", Fields(aFields).Select(Function(f) Uri.EscapeDataString(f.Key) & "=" & Uri.EscapeDataString(f.Value)))
-        Return Send(FormAction(), Text.Encoding.UTF8.GetBytes(sBody), "application/x-www-form-urlencoded")
+        Dim sBody As String = String.Join("&", Fields(aFields).Select(Function(f) Web.HttpUtility.UrlEncode(f.Key, _oEncoding) & "=" & Web.HttpUtility.UrlEncode(f.Value, _oEncoding)))
+        Return Send(FormAction(), Text.Encoding.ASCII.GetBytes(sBody), "application/x-www-form-urlencoded")
     End Function
 
     ' Posts the current page back as multipart/form-data, with the file sPath in the input sFileField.
@@ -166,6 +168,7 @@ Public Class Browser
             Html = oReader.ReadToEnd()
         End Using
         Address = oResponse.ResponseUri.ToString()
+        _oEncoding = Text.Encoding.GetEncoding(oResponse.CharacterSet)
         Return Html
     End Function
 End Class

@@ -8,10 +8,10 @@ Public Class ThirdPartyAndFeedbackTests
         oBrowser.Post("txtApiID=3456", "txtUserName=third", "cmdCredits=Credits")
         Assert.Matches("<span id=""lblResult"">100</span>", oBrowser.Html)
 
-        oBrowser.Post("txtCellNumber=0821234567", "txtOriginator=Third", "txtMessage=Via the API", "cmdSend=Send")
+        oBrowser.Post("txtCellNumber=0821234567", "txtOriginator=Third", "txtMessage=" & Uri.EscapeDataString("Café très bien"), "cmdSend=Send")
         Dim sID As String = Regex.Match(oBrowser.Html, "value=""(\d+)"" name=""txtMessageID""").Groups(1).Value
         Assert.NotEqual("", sID)
-        Assert.Contains(sID & vbTab & "third@3456" & vbTab & "Third" & vbTab & "27821234567" & vbTab & "Via the API", IO.File.ReadAllText(Site.MessageFile))
+        Assert.Contains(sID & vbTab & "third@3456" & vbTab & "Third" & vbTab & "27821234567" & vbTab & "Café très bien", IO.File.ReadAllText(Site.MessageFile))
 
         Assert.Contains(">" & sID & " Status: 004<", oBrowser.Post("cmdQuery=Query"))
         Assert.Contains("<span id=""lblResult"">99</span>", oBrowser.Post("cmdCredits=Credits"))
