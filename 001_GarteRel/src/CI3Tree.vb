@@ -141,7 +141,7 @@ Public Class CI3Tree
             Return m_eTreeStyle
         End Get
     End Property
-    Friend ReadOnly Property TreeOrderStyle() As enumTreeStyle
+    Friend ReadOnly Property TreeOrderStyle() As enumTreeOrderStyle
         Get
             Return m_eTreeOrderStyle
         End Get
@@ -289,13 +289,15 @@ Public Class CI3Tree
     ''' <summary>
     ''' Returns False when the parent is unknown, or when sKey exists and bFailIfExists is True.
     ''' When bFailIfExists is False, an existing node is moved under the parent and renamed instead.
+    ''' A key held by a node of another kind always returns False.
     ''' </summary>
     Public Function AddFolder(ByVal sParentKey As String, ByVal sKey As String, ByVal sCaption As String, Optional ByVal bFailIfExists As Boolean = True) As Boolean
         Dim nodParent As CI3Node
         Dim fld As CI3Folder
         nodParent = FindNode(sParentKey)
         If (nodParent Is Nothing) Then Return False
-        fld = CType(FindNode(sKey), CI3Folder)
+        fld = TryCast(FindNode(sKey), CI3Folder)
+        If (fld Is Nothing) And Not (FindNode(sKey) Is Nothing) Then Return False
         If (fld Is Nothing) Then
             fld = New CI3Folder(Me, nodParent, sKey, sCaption, m_sFolderOpenImage, m_sFolderCloseImage, m_sFolderEmptyImage, m_sCssTDFolder, m_sCssAFolder, m_sCssAFolderSelected, True, False)
             fld.ChangeParent(nodParent)
@@ -317,7 +319,8 @@ Public Class CI3Tree
         Dim sImg As String
         nodParent = FindNode(sParentKey)
         If (nodParent Is Nothing) Then Return False
-        itm = CType(FindNode(sKey), CI3ItemTree)
+        itm = TryCast(FindNode(sKey), CI3ItemTree)
+        If (itm Is Nothing) And Not (FindNode(sKey) Is Nothing) Then Return False
         sImg = sImage
         If (sImg = "") Then sImg = m_sItemDefaultImage
         If (itm Is Nothing) Then

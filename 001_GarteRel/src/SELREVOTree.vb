@@ -129,11 +129,12 @@ Public Class SELREVOTree
     End Sub
 
     ''' <summary>
-    ''' Drops the per-request reference only. The Session entry is untouched, so the tree state
-    ''' survives to the next request.
+    ''' Drops the per-request reference and raises Unload. The Session entry is untouched, so the
+    ''' tree state survives to the next request.
     ''' </summary>
     Protected Overrides Sub OnUnload(ByVal e As System.EventArgs)
         m_tree = Nothing
+        MyBase.OnUnload(e)
     End Sub
 
 #End Region
