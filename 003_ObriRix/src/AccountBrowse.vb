@@ -10,7 +10,7 @@ Imports ErrorManager.ErrorManagement
 Public Class AccountBrowse
 
     ''' <summary>
-    ''' There is no error handler here, so any failure propagates to the caller. An id with no
+    ''' Any failure closes the connection and propagates to the caller. An id with no
     ''' matching row deletes nothing and raises no error.
     ''' </summary>
     Public Sub DeleteRecord(ByVal nAccountID As Long)
@@ -31,7 +31,12 @@ Public Class AccountBrowse
         oOleDbCommand.Connection = oOleDbconnection
         oOleDbCommand.CommandText = sSQL
         oOleDbCommand.CommandType = CommandType.Text
-        oOleDbCommand.ExecuteNonQuery()
+        Try
+            oOleDbCommand.ExecuteNonQuery()
+        Catch
+            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            Throw
+        End Try
 
         oOleDbCommand.Dispose()
         oOleDbCommand = Nothing
@@ -76,7 +81,12 @@ Public Class AccountBrowse
         Dim oOleDbDataAdapter As New OleDbDataAdapter(oOleDbCommand)
         Dim oDataSet As New DataSet
 
-        oOleDbDataAdapter.Fill(oDataSet)
+        Try
+            oOleDbDataAdapter.Fill(oDataSet)
+        Catch
+            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            Throw
+        End Try
         oOleDbDataAdapter.Dispose()
         oOleDbDataAdapter = Nothing
 

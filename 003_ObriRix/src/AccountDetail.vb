@@ -100,7 +100,7 @@ FinallyProc:
     End Sub
 
     ''' <summary>
-    ''' Unlike the other methods here, failures are rethrown as "Error adding account" with the
+    ''' Failures close the connection and are rethrown as "Error adding account" with the
     ''' original as the inner exception. If no connection opens, nothing is inserted and no error is
     ''' raised. The new AccountID is not read back, so AccountID keeps whatever value it held.
     ''' </summary>
@@ -141,6 +141,7 @@ FinallyProc:
             oOleDbconnection = Nothing
 
         Catch ex As Exception
+            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
             Throw New Exception("Error adding account", ex)
         End Try
 
@@ -149,7 +150,7 @@ FinallyProc:
     ''' <summary>
     ''' Uses the AccountID currently held, so LoadData or an AccountID assignment must come first.
     ''' With the default 0, only a row whose id is 0 is changed. Errors end at FinallyProc, which
-    ''' disposes the command and closes the connection without raising.
+    ''' disposes the command, closes the connection and raises the error again.
     ''' </summary>
     Public Sub UpdateRecord()
 
@@ -193,6 +194,7 @@ FinallyProc:
 
         oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
         oOleDbconnection = Nothing
+        Throw Err.GetException()
 
     End Sub
 

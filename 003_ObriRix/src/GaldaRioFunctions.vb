@@ -108,7 +108,7 @@ Public Class GaldaRioFunctions
             sEncryptedWord = objEncryptDecrypt.DecryptStringFromHex(sEncryptedWord, sEncryptionPhrase)
         Next
 
-        If sPassword.Trim = sEncryptedWord.Trim Then
+        If ds.Tables(0).Rows.Count > 0 And sPassword.Trim = sEncryptedWord.Trim Then
             Return True
         Else
             Return False
@@ -132,7 +132,7 @@ ErrHand:
 
     Public Function BlankIfNull(ByRef Value) As Object
         Try
-            If Value Is Nothing Then
+            If Value Is Nothing OrElse IsDBNull(Value) Then
                 Return ""
             Else
                 Return Trim(CType(Value, String))
@@ -204,7 +204,7 @@ ErrHand:
         s = ""
         If iLen <> 0 Then
             Do While i <= iLen
-                If Mid(sStr, i, 1) = "'" Then
+                If Mid(sStr, i, 1) = OldChar Then
                     s = s & NewChar
                 Else
                     s = s & Mid(sStr, i, 1)
@@ -257,6 +257,19 @@ ErrHand:
         sNewDate = Format(dtDate, "yyyy/MM")
 
         Return sNewDate
+    End Function
+
+    'A cell number as the gateway takes it: 0821234567, 821234567 (as Excel keeps it) and
+    '27821234567 all give 27821234567
+    Public Function GetInternationalNumber(ByVal sCellNumber As String) As String
+        sCellNumber = sCellNumber.Trim
+        If sCellNumber.StartsWith("0") Then
+            Return "27" & sCellNumber.Substring(1)
+        ElseIf sCellNumber.StartsWith("27") Then
+            Return sCellNumber
+        Else
+            Return "27" & sCellNumber
+        End If
     End Function
 
     Public Function GetSystemDateTime() As String
@@ -664,9 +677,9 @@ ErrHand:
 
         sURL = ""
         sURL += ConfigurationSettings.AppSettings("Gateway")
-        sURL += "?username=" & sUserName.Trim & "@pelrotia"
+        sURL += "?username=" & HttpUtility.UrlEncode(sUserName.Trim) & "@pelrotia"
         sURL += "&password=" & sPassWord.Trim
-        sURL += "&message=" & sMessage.Trim
+        sURL += "&message=" & HttpUtility.UrlEncode(sMessage.Trim)
         sURL += "&originator=" & sOriginator.Trim
         sURL += "&mobile=" & sMobile
         Try
@@ -683,6 +696,7 @@ ErrHand:
             reader.Close()
             Return sReturnValue
         Catch ex
+            If Not response Is Nothing Then response.Close()
             Return ex.Message
         End Try
 
@@ -702,7 +716,7 @@ ErrHand:
 
         sURL = ""
         sURL += ConfigurationSettings.AppSettings("CreditsGateway")
-        sURL += "?username=" & sAccountName.Trim & "@pelrotia"
+        sURL += "?username=" & HttpUtility.UrlEncode(sAccountName.Trim) & "@pelrotia"
         sURL += "&password=" & sPassWord.Trim
         Try
             request = WebRequest.Create(sURL)
@@ -718,6 +732,7 @@ ErrHand:
             reader.Close()
             Return sReturnValue
         Catch ex
+            If Not response Is Nothing Then response.Close()
             Return ex.Message
         End Try
 
@@ -781,7 +796,7 @@ ErrHand:
             sURL += "http://api.vodazone.co.za/http/sendmsg?"
             sURL += "session_id=" & sSessionID.Trim
             sURL += "&to=" & sMobile.Trim
-            sURL += "&text=" & sMessage.Trim
+            sURL += "&text=" & HttpUtility.UrlEncode(sMessage.Trim)
             sURL += "&from=" & sOriginator.Trim
             sURL += "&deliv_ack=1"
             request = WebRequest.Create(sURL)
@@ -900,11 +915,16 @@ ErrHand:
         sSQL += " ORDER BY SeqNum "
         comm = New OleDbCommand(sSQL, cn)
         comm.Parameters.AddWithValue("@TwoWayAccountName", sTwoWayAccountName)
-        comm.Parameters.Add("@FromDate", OleDbType.Date).Value = DateTime.Parse(sFromDate.Trim, System.Globalization.CultureInfo.InvariantCulture)
-        comm.Parameters.Add("@ToDate", OleDbType.Date).Value = DateTime.Parse(sToDate.Trim, System.Globalization.CultureInfo.InvariantCulture)
-        da = New OleDbDataAdapter(comm)
-        ds = New DataSet
-        da.Fill(ds)
+        Try
+            comm.Parameters.Add("@FromDate", OleDbType.Date).Value = DateTime.Parse(sFromDate.Trim, System.Globalization.CultureInfo.InvariantCulture)
+            comm.Parameters.Add("@ToDate", OleDbType.Date).Value = DateTime.Parse(sToDate.Trim, System.Globalization.CultureInfo.InvariantCulture)
+            da = New OleDbDataAdapter(comm)
+            ds = New DataSet
+            da.Fill(ds)
+        Catch
+            CloseSQLServerConnection(cn)
+            Throw
+        End Try
         da.Dispose()
         da = Nothing
         comm.Dispose()
@@ -1028,7 +1048,9 @@ ErrHand:
         cmd.Parameters.AddWithValue("@Message", sMessage.Trim)
         cmd.ExecuteNonQuery()
 
+        cmd.Dispose()
         cmd = Nothing
+        CloseSQLServerConnection(cn)
         cn = Nothing
 
     End Sub

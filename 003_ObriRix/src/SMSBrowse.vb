@@ -47,7 +47,12 @@ Public Class SMSBrowse
         objCmd.CommandText = sSQL
         objAdpt = New OleDbDataAdapter(objCmd)
         dsData = New DataSet()
-        objAdpt.Fill(dsData)
+        Try
+            objAdpt.Fill(dsData)
+        Catch
+            objFunc.CloseSQLServerConnection(objConn)
+            Throw
+        End Try
 
         objAdpt.Dispose()
         objAdpt = Nothing

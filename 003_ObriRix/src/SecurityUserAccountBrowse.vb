@@ -27,7 +27,12 @@ Public Class SecurityUserAccountBrowse
         cmUpdate.CommandType = CommandType.Text
 
         'Execute the Delete Command
-        cmUpdate.ExecuteNonQuery()
+        Try
+            cmUpdate.ExecuteNonQuery()
+        Catch
+            des.CloseSQLServerConnection(cn)
+            Throw
+        End Try
 
         'Dispose the Command Object
         cmUpdate.Dispose()
@@ -87,7 +92,12 @@ Public Class SecurityUserAccountBrowse
         'Build the SQL Data Adapter and Fill the Dataset
         da = New OleDbDataAdapter(cm)
         ds = New DataSet()
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            des.CloseSQLServerConnection(cn)
+            Throw
+        End Try
 
         'Dispose of the objects
         da.Dispose()

@@ -43,8 +43,8 @@ Public Class SecurityUserAccountDetail
         Dim cmUpdate As New OleDbCommand
         Dim des As New GaldaRioFunctions()
 
-        ' Any error jumps to PROC_ERR, which closes the command and connection and returns without
-        ' raising, so the caller is not told the insert failed.
+        ' Any error jumps to PROC_ERR, which closes the command and connection and raises the error
+        ' again, so the caller is told the insert failed.
         On Error GoTo PROC_ERR
 
         Dim sSQLCommand As String
@@ -98,6 +98,7 @@ PROC_ERR:
         'Close the Connection
         des.CloseSQLServerConnection(cn)
         cn = Nothing
+        Throw Err.GetException()
 
     End Sub
 End Class

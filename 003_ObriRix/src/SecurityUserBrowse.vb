@@ -27,7 +27,12 @@ Public Class SecurityUserBrowse
         cmUpdate.CommandType = CommandType.Text
 
         'Execute the Delete Command
-        cmUpdate.ExecuteNonQuery()
+        Try
+            cmUpdate.ExecuteNonQuery()
+        Catch
+            des.CloseSQLServerConnection(cn)
+            Throw
+        End Try
 
         'Dispose the Command Object
         cmUpdate.Dispose()
@@ -103,7 +108,12 @@ Public Class SecurityUserBrowse
         'Build the SQL Data Adapter and Fill the Dataset
         da = New OleDbDataAdapter(cm)
         ds = New DataSet()
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            des.CloseSQLServerConnection(cn)
+            Throw
+        End Try
 
         'Dispose of the objects
         da.Dispose()

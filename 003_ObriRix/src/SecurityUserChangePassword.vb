@@ -116,9 +116,9 @@ Public Class SecurityUserChangePassword
                 _nSecurityUserID = drwView.Item("SecurityUserID")
                 _sSecurityUserName = drwView.Item("SecurityUserName")
                 _sSecurityUserLongName = drwView.Item("SecurityUserLongName")
-                ' A null SecurityUserWord or a failed decryption goes to EndWithError. The ID
-                ' and both names are already set by then, but the old password keeps its
-                ' previous value.
+                ' A null SecurityUserWord or a failed decryption goes to EndWithError, which
+                ' raises the error again. The ID and both names are already set by then, but
+                ' the old password keeps its previous value.
                 _sSecurityUserOldWord = objEncrypt.DecryptStringFromHex(drwView.Item("SecurityUserWord"), sSecretKey)
             Next
 
@@ -132,7 +132,7 @@ Public Class SecurityUserChangePassword
 EndWithError:
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 
@@ -188,7 +188,7 @@ EndWithError:
         objCmd = Nothing
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 

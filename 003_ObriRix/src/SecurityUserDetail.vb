@@ -238,7 +238,7 @@ EndWithError:
         objCmd = Nothing
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 
@@ -299,7 +299,7 @@ EndWithError:
         objCmd = Nothing
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 

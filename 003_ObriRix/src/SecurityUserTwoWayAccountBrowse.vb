@@ -30,7 +30,12 @@ Public Class SecurityUserTwoWayAccountBrowse
         objCmd.Connection = objConn
         objCmd.CommandText = sSQL
         objCmd.CommandType = CommandType.Text
-        objCmd.ExecuteNonQuery()
+        Try
+            objCmd.ExecuteNonQuery()
+        Catch
+            objFunc.CloseSQLServerConnection(objConn)
+            Throw
+        End Try
         objCmd.Dispose()
         objCmd = Nothing
 
@@ -95,7 +100,12 @@ Public Class SecurityUserTwoWayAccountBrowse
         objCmd.CommandText = sSQL
         objAdpt = New OleDbDataAdapter(objCmd)
         dsData = New DataSet()
-        objAdpt.Fill(dsData)
+        Try
+            objAdpt.Fill(dsData)
+        Catch
+            objFunc.CloseSQLServerConnection(objConn)
+            Throw
+        End Try
 
         objAdpt.Dispose()
         objAdpt = Nothing

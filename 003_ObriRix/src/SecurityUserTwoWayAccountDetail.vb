@@ -95,7 +95,7 @@ EndWithError:
         objCmd = Nothing
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 

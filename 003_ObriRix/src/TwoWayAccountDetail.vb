@@ -240,7 +240,7 @@ EndWithError:
         objCmd = Nothing
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 
@@ -306,7 +306,7 @@ EndWithError:
         objCmd = Nothing
         objFunc.CloseSQLServerConnection(objConn)
         objConn = Nothing
-        Exit Sub
+        Throw Err.GetException()
 
     End Sub
 
