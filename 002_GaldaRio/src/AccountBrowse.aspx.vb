@@ -20,6 +20,9 @@ Public Class AccountBrowse
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
 
         If Not IsPostBack Then
             If Session("AccountDS") Is Nothing Then
@@ -65,6 +68,7 @@ Public Class AccountBrowse
 
     Private Sub grdAccount_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles grdAccount.PageIndexChanged
         grdAccount.CurrentPageIndex = e.NewPageIndex
+        Session("AccountPageNumber") = e.NewPageIndex
         BindGrid()
     End Sub
 
@@ -93,6 +97,8 @@ Public Class AccountBrowse
         If Not grdAccount.SelectedIndex = -1 Then
             Dim sQueryString As String = "AccountDetail.aspx?AccountID=" & GetAccountID() & "&ViewMode=CHANGE"
             Session("AccountDS") = Nothing
+            Session("AccountGridIndex") = -1
+            Session("AccountPageNumber") = 0
             Response.Redirect(sQueryString)
         Else
             BindGrid()

@@ -34,6 +34,9 @@ Public Class AccountDetail
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
         If Not IsPostBack Then 'In the original Page Load
             nAccountID = Request.QueryString("AccountID")
             sViewMode = Request.QueryString("ViewMode")

@@ -16,10 +16,12 @@
           <asp:RequiredFieldValidator id="reqSelectedAccountName" runat="server" ControlToValidate="txtSelectedAccountName" ErrorMessage="Please choose an account">*</asp:RequiredFieldValidator></td></tr>
       <tr><td><asp:Label id="lblFromDate" runat="server" Text="From (dd/MM/yyyy)" /></td>
         <td><asp:TextBox id="txtFromDate" runat="server" />
-          <asp:RequiredFieldValidator id="reqFromDate" runat="server" ControlToValidate="txtFromDate" ErrorMessage="From date is required">*</asp:RequiredFieldValidator></td></tr>
+          <asp:RequiredFieldValidator id="reqFromDate" runat="server" ControlToValidate="txtFromDate" ErrorMessage="From date is required">*</asp:RequiredFieldValidator>
+          <asp:CompareValidator id="comFromDate" runat="server" ControlToValidate="txtFromDate" Operator="DataTypeCheck" Type="Date" ErrorMessage="From date is not a date">*</asp:CompareValidator></td></tr>
       <tr><td><asp:Label id="lblToDate" runat="server" Text="To (dd/MM/yyyy)" /></td>
         <td><asp:TextBox id="txtToDate" runat="server" />
-          <asp:RequiredFieldValidator id="reqToDate" runat="server" ControlToValidate="txtToDate" ErrorMessage="To date is required">*</asp:RequiredFieldValidator></td></tr>
+          <asp:RequiredFieldValidator id="reqToDate" runat="server" ControlToValidate="txtToDate" ErrorMessage="To date is required">*</asp:RequiredFieldValidator>
+          <asp:CompareValidator id="comToDate" runat="server" ControlToValidate="txtToDate" Operator="DataTypeCheck" Type="Date" ErrorMessage="To date is not a date">*</asp:CompareValidator></td></tr>
       <tr><td></td><td><asp:Button id="cmdGetSMSList" runat="server" Text="Get list" /></td></tr>
     </table>
   </form>

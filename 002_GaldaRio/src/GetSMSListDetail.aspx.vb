@@ -47,7 +47,7 @@ Public Class GetSMSListDetail
             Session("SMSListPageNumber") = Nothing
             Dim lcFromDate As String = Format(CDate(txtFromDate.Text.Trim), "long date")
             Dim lcToDate As String = Format(DateAdd(DateInterval.Day, 1, CDate(txtToDate.Text.Trim)), "long date")
-            Response.Redirect("PrepareTasks.aspx?Task=GetSMSList&AccountName=" & txtSelectedAccountName.Text.Trim & "&FromDate=" & lcFromDate & "&ToDate=" & lcToDate)
+            Response.Redirect("PrepareTasks.aspx?Task=GetSMSList&AccountName=" & Server.UrlEncode(txtSelectedAccountName.Text.Trim) & "&FromDate=" & lcFromDate & "&ToDate=" & lcToDate)
         End If
     End Sub
 

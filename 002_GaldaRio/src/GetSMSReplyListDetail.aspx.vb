@@ -75,7 +75,7 @@ Public Class GetSMSReplyListDetail
             ' ToDate already holds the day after the chosen one, so 10/06 becomes 11/06. The
             ' "long date" text follows the en-ZA culture set in Page_Load.
             lcToDate = Format(ldToDate, "long date")
-            Response.Redirect("PrepareTasks.aspx?Task=GetSMSReplyList&AccountName=" & txtSelectedAccountName.Text.Trim & "&FromDate=" & lcFromDate & "&ToDate=" & lcToDate)
+            Response.Redirect("PrepareTasks.aspx?Task=GetSMSReplyList&AccountName=" & Server.UrlEncode(txtSelectedAccountName.Text.Trim) & "&FromDate=" & lcFromDate & "&ToDate=" & lcToDate)
         End If
 
     End Sub

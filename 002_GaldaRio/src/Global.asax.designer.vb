@@ -38,7 +38,7 @@ Public Class [Global]
         Dim lcLogError As ErrorManager.CLogError
 
         'Fires when an error occurs - 
-        lcLogError = New ErrorManager.CLogError(Server.GetLastError(), Session, Request)
+        lcLogError = New ErrorManager.CLogError(Server.GetLastError(), Context.Session, Request)
         lcLogError.LogError()
     End Sub
 

@@ -211,6 +211,7 @@ Public Class ImportFunctions
 
         Catch Excep As Exception
             bSetupTableStructure = False
+            LusFunctions.CloseSQLServerConnection(cnUBP)
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Setup Table Structure Error")
 
         End Try
@@ -253,6 +254,7 @@ Public Class ImportFunctions
             cmUBP.CommandText = sCreate
             cmUBP.CommandType = CommandType.Text
             cmUBP.ExecuteNonQuery()
+            .CloseSQLServerConnection(cnUBP)
         End With
 
         ' From here on, any error ends the function through RESUME2 and it returns False.
@@ -453,6 +455,7 @@ RESUME2:
 
         Catch Excep As Exception
             bValidateBankAccounts = False
+            LusFunctions.CloseSQLServerConnection(cnUBP)
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Validate Bank Account Error")
         End Try
 
@@ -502,8 +505,8 @@ RESUME2:
 
         Catch Excep As Exception
             ' Any exception, including failure to create the COM object or to open its connection,
-            ' returns False. Callers cannot tell this apart from an invalid account.
-            bValidateBankAccountNumber = False
+            ' reaches the caller, so it is not taken for an invalid account.
+            Throw
         End Try
 
     End Function
@@ -733,14 +736,18 @@ RESUME2:
         If cnUBP IsNot Nothing Then
             sSelect = ""
             ' Amount is treated as a whole number of cents. For example, "012345" becomes 123.45.
-            ' Text that cannot be cast raises an error to the caller, since this function has no
-            ' handler.
+            ' Text that cannot be cast closes the connection and raises an error to the caller.
             sSelect = sSelect & "SELECT SUM(CAST(Amount As Money) / 100) "
             sSelect = sSelect & "  FROM " & _sSecurityUserName & sTemplateTableName
             cmUBP = New OleDbCommand(sSelect, cnUBP)
             daUBP = New OleDbDataAdapter(cmUBP)
             dsUBP = New DataSet()
-            daUBP.Fill(dsUBP)
+            Try
+                daUBP.Fill(dsUBP)
+            Catch
+                LusFunctions.CloseSQLServerConnection(cnUBP)
+                Throw
+            End Try
             daUBP.Dispose()
             daUBP = Nothing
             cmUBP.Dispose()

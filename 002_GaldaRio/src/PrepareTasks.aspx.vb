@@ -74,7 +74,7 @@ Public Class PrepareTasks
                     Dim ts As New ThreadStart(AddressOf UploadFile)
                     Dim t As New Thread(ts)
                     t.Start()
-                    Response.Redirect("PleaseWait.aspx?IsFileUploaded=" & IsFileUploaded.ToString() & "&Task=" & sTask & "&AccountName=" & sAccountName)
+                    Response.Redirect("PleaseWait.aspx?IsFileUploaded=" & IsFileUploaded.ToString() & "&Task=" & sTask & "&AccountName=" & Server.UrlEncode(sAccountName))
 
                 Case "SendBulkSMS"
                     sAccountName = Request.QueryString("AccountName").ToString()
@@ -89,7 +89,7 @@ Public Class PrepareTasks
                     Dim ts As New ThreadStart(AddressOf SendBulkSMS)
                     Dim t As New Thread(ts)
                     t.Start()
-                    Response.Redirect("PleaseWait.aspx?IsBulkSMSSent=" & IsBulkSMSSent.ToString() & "&Task=" & sTask & "&AccountName=" & sAccountName)
+                    Response.Redirect("PleaseWait.aspx?IsBulkSMSSent=" & IsBulkSMSSent.ToString() & "&Task=" & sTask & "&AccountName=" & Server.UrlEncode(sAccountName))
 
                 Case "GetSMSList"
                     sAccountName = Request.QueryString("AccountName").ToString()
@@ -107,7 +107,7 @@ Public Class PrepareTasks
                     Dim tSMS As New Thread(tsSMS)
                     tSMS.ApartmentState = System.Threading.ApartmentState.STA
                     tSMS.Start()
-                    Response.Redirect("PleaseWait.aspx?IsSMSListReady=" & IsSMSListReady.ToString() & "&Task=" & sTask & "&AccountName=" & sAccountName)
+                    Response.Redirect("PleaseWait.aspx?IsSMSListReady=" & IsSMSListReady.ToString() & "&Task=" & sTask & "&AccountName=" & Server.UrlEncode(sAccountName))
 
                 Case "GetSMSReplyList"
                     sAccountName = Request.QueryString("AccountName").ToString()
@@ -125,7 +125,7 @@ Public Class PrepareTasks
                     Dim tSMS As New Thread(tsSMS)
                     tSMS.ApartmentState = System.Threading.ApartmentState.STA
                     tSMS.Start()
-                    Response.Redirect("PleaseWait.aspx?IsSMSReplyListReady=" & IsSMSReplyListReady.ToString() & "&Task=" & sTask & "&AccountName=" & sAccountName)
+                    Response.Redirect("PleaseWait.aspx?IsSMSReplyListReady=" & IsSMSReplyListReady.ToString() & "&Task=" & sTask & "&AccountName=" & Server.UrlEncode(sAccountName))
 
             End Select
         End If
@@ -134,6 +134,8 @@ Public Class PrepareTasks
     Private Sub UploadFile()
         Dim oGaldaRioFunctions As New ObriRix.GaldaRioFunctions
         Dim oDSContactsFileData As New DataSet()
+        Dim oDBConnection As New OleDb.OleDbConnection()
+        Dim oDBCommand As New OleDb.OleDbCommand()
         Try
             Dim sFileData As String
             Dim sFileName As String
@@ -188,8 +190,6 @@ Public Class PrepareTasks
                 sSubTask = "Inserting content into Database..."
                 ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, "")
 
-                Dim oDBConnection As New OleDb.OleDbConnection()
-                Dim oDBCommand As New OleDb.OleDbCommand()
                 Dim iCount As Long
                 Dim iTotalInsertNum As Long
                 Dim sSQL As String
@@ -251,6 +251,8 @@ Public Class PrepareTasks
             ThreadResults.Add(IsFileUploaded, "1")
 
         Catch Ex As Exception
+            If Not (_exr Is Nothing) Then _exr.Dispose()
+            If Not (oDBConnection Is Nothing) Then oGaldaRioFunctions.CloseSQLServerConnection(oDBConnection)
             ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, Ex.Message)
         End Try
     End Sub
@@ -280,7 +282,7 @@ Public Class PrepareTasks
             For Each oDRSMSInfo In oDS.Tables(0).Rows
                 sSMSSenderAlphaNameOrNum = sAccountName
                 sSMSOriginator = oDRSMSInfo("Originator").Trim
-                sSMSReceipientMSISDN = "27" & oDRSMSInfo("CellPhone").Trim.Substring(1)
+                sSMSReceipientMSISDN = oGaldaRioFunctions.GetInternationalNumber(oDRSMSInfo("CellPhone"))
                 sSMSMessage = oDRSMSInfo("Message").Trim
                 sReturnCode = oGaldaRioFunctions.SendSMS(sSMSSenderAlphaNameOrNum, sSMSOriginator, sSMSReceipientMSISDN, sSMSMessage)
                 If InStr(sReturnCode, "OK") > 0 Then
@@ -319,6 +321,7 @@ Public Class PrepareTasks
 
 
         Catch Ex As Exception
+            If Not (oDBConnection Is Nothing) Then oGaldaRioFunctions.CloseSQLServerConnection(oDBConnection)
             ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, Ex.Message)
         End Try
 
@@ -344,6 +347,7 @@ Public Class PrepareTasks
 
         Catch ex As Exception
             Dim sErrors As String = ex.Message
+            ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, sErrors)
         End Try
 
     End Sub
@@ -364,7 +368,7 @@ Public Class PrepareTasks
             ThreadResults.Add(IsSMSReplyListReady, "1")
 
         Catch ex As Exception
-
+            ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, ex.Message)
         End Try
 
     End Sub

@@ -120,11 +120,12 @@ Public Class SMSBrowse
 
     Private Sub grdSMS_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles grdSMS.PageIndexChanged
         Me.grdSMS.CurrentPageIndex = e.NewPageIndex
+        Session("SMSPageNumber") = e.NewPageIndex
         BindGrid()
     End Sub
 
     Private Sub cmdSendSMS_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSendSMS.Click
-        Response.Redirect("PrepareTasks.aspx?Task=SendBulkSMS&AccountName=" & txtLimitAccountName.Text.Trim)
+        Response.Redirect("PrepareTasks.aspx?Task=SendBulkSMS&AccountName=" & Server.UrlEncode(txtLimitAccountName.Text.Trim))
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.Click

@@ -79,6 +79,9 @@ Public Class SecurityUserAccountBrowse
             ' in.
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
         ' *******************************************************************
         If Not IsPostBack Then
             ' Get the data from the database and bind the grid
@@ -179,6 +182,7 @@ Public Class SecurityUserAccountBrowse
     Private Sub grdSecurityUserAccount_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles grdSecurityUserAccount.PageIndexChanged
         ' Set CurrentPageIndex to the page the user clicked.
         grdSecurityUserAccount.CurrentPageIndex = e.NewPageIndex
+        Session("SecurityUserAccountPageNumber") = e.NewPageIndex
         ' Rebind the data to the DataGrid control.
         BindGrid()
     End Sub

@@ -42,6 +42,9 @@ Public Class SecurityUserAccountDetail
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
         ' *******************************************************************
         If Not IsPostBack Then
             ' Get the View Mode, via the query string

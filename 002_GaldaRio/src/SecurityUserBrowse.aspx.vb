@@ -63,6 +63,9 @@ Public Class SecurityUserBrowse
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
 
         If Not (IsPostBack) Then
             With moSecurityUserBrowse
@@ -129,6 +132,7 @@ Public Class SecurityUserBrowse
 
     Private Sub grdSecurityUser_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles grdSecurityUser.PageIndexChanged
         grdSecurityUser.CurrentPageIndex = e.NewPageIndex
+        Session("SecurityUserPageNumber") = e.NewPageIndex
         Call BindGrid()
     End Sub
 
@@ -169,6 +173,8 @@ Public Class SecurityUserBrowse
             SecurityUserURL &= "SecurityUserDetail.aspx?SecurityUserID=" & GetSecurityUserID()
             SecurityUserURL &= "&ViewMode=" & "CHANGE"
             Session("SecurityUserDS") = Nothing
+            Session("SecurityUserGridIndex") = -1
+            Session("SecurityUserPageNumber") = 0
             Response.Redirect(SecurityUserURL)
         Else
             Call BindGrid()

@@ -59,6 +59,7 @@ Public Class SecurityUserChangePassword
     End Sub
 
     Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
+        If Not IsValid Then Exit Sub
         Dim SecurityUserOldWordDB As String = CType(Session("SecurityUserOldWord"), String)
         If (txtSecurityUserOldWord.Text.Trim = SecurityUserOldWordDB.Trim) Then
             lblWrongOldPassword.Text = ""

@@ -44,6 +44,9 @@ Public Class SecurityUserDetail
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
 
         If Not IsPostBack Then
 

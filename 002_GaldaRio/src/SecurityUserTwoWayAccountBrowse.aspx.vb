@@ -74,6 +74,9 @@ Public Class SecurityUserTwoWayAccountBrowse
         If (Session.Item("UserName") = "" Or Session.Item("UserName") Is Nothing) Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session.Item("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
 
         If Not (Page.IsPostBack) Then
 
@@ -189,6 +192,7 @@ Public Class SecurityUserTwoWayAccountBrowse
     Private Sub grdSecurityUserTwoWayAccount_PageIndexChanged(source As Object, e As DataGridPageChangedEventArgs) Handles grdSecurityUserTwoWayAccount.PageIndexChanged
         ' set the datagrid to the new page number
         grdSecurityUserTwoWayAccount.CurrentPageIndex = e.NewPageIndex
+        Session.Item("SecurityUserTwoWayAccountPageNumber") = e.NewPageIndex
         BindGrid()
     End Sub
 

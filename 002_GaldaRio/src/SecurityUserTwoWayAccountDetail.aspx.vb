@@ -46,6 +46,9 @@ Public Class SecurityUserTwoWayAccountDetail
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
 
         If Not IsPostBack Then
             sViewMode = Request.QueryString("ViewMode")

@@ -125,9 +125,7 @@ Public Class SendBulkSMS
                         Session.Item("FileSavePath") = HttpContext.Current.Request.MapPath("_upload/")
                         Session.Item("AccountName") = txtSelectedAccountName.Text.Trim
                         Session.Item("Originator") = txtOriginator.Text.Trim
-                        ' The sheet name is always "Sheet1". The text in txtSheetName is not
-                        ' used.
-                        Session.Item("SheetName") = "Sheet1"
+                        Session.Item("SheetName") = txtSheetName.Text.Trim
                         Session.Item("SheetRange") = txtSheetRange.Text.Trim
 
                         ' Redirect ends this response, so no code after this line runs.

@@ -65,7 +65,7 @@ Public Class SendSingleSMS
                 txtResult.Text = ""
                 Exit Sub
             End If
-            sCellNumber = "27" + txtCellNumber.Text.Substring(1).Trim
+            sCellNumber = oFunctions.GetInternationalNumber(txtCellNumber.Text)
             sOriginator = txtOriginator.Text.Trim
             sSMSMessage = txtMessage.Text.Trim
             txtResult.Text = oFunctions.SendSMS(sAccountName, sOriginator, sCellNumber, sSMSMessage)

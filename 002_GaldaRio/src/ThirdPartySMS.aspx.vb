@@ -24,6 +24,9 @@ Public Class ThirdPartySMS
         If Session("UserName") = "" Or Session("UserName") Is Nothing Then
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
         txtMessage.Attributes.Add("onfocus", "javascript:SMSMessageCountDown()")
         txtMessage.Attributes.Add("onKeyPress", "javascript:isCharIllegal()")
         txtOriginator.Attributes.Add("onKeyPress", "javascript:isApostrophe()")
@@ -32,7 +35,7 @@ Public Class ThirdPartySMS
     Private Sub cmdSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSend.Click
         If Not IsValid Then Exit Sub
         Dim sSessionID As String = moFunctions.AuthenticateVodazoneSMS(txtApiID.Text, txtUserName.Text)
-        Dim sAnswer As String = moFunctions.SendVodazoneSMS(sSessionID, "27" & txtCellNumber.Text.Trim.Substring(1), txtOriginator.Text, txtMessage.Text)
+        Dim sAnswer As String = moFunctions.SendVodazoneSMS(sSessionID, moFunctions.GetInternationalNumber(txtCellNumber.Text), txtOriginator.Text, txtMessage.Text)
         If sAnswer.StartsWith("ID:") Then
             txtMessageID.Text = sAnswer.Substring(3).Trim
             lblResult.Text = "Sent"

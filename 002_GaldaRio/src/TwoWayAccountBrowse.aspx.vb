@@ -83,6 +83,9 @@ Public Class TwoWayAccountBrowse
             ' in.
             Response.Redirect("ReloadLoginForms.aspx?Message=NotLoggedIn")
         End If
+        If Session("SecurityUserName").ToUpper().Trim() <> "ADMINUSER" Then
+            Response.Redirect("Welcome.aspx")
+        End If
 
         If Not IsPostBack Then
 
@@ -180,6 +183,7 @@ Public Class TwoWayAccountBrowse
     Private Sub grdTwoWayAccount_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles grdTwoWayAccount.PageIndexChanged
         'WHEN THE DATAGRID PAGE IS CHANGED BY SELECTING DIFFERENT PAGE NUMBERS IN THE DATAGRID FOOTER
         grdTwoWayAccount.CurrentPageIndex = e.NewPageIndex
+        Session("TwoWayAccountPageNumber") = e.NewPageIndex
         BindGrid()
     End Sub
 
@@ -247,8 +251,11 @@ Public Class TwoWayAccountBrowse
             lQueryString += "TwoWayAccountDetail.aspx?TwoWayAccountID=" & GetTwoWayAccountID()
             lQueryString += "&ViewMode=CHANGE"
 
-            ' Cleared so the changed values are loaded from the store on return.
+            ' Cleared so the changed values are loaded from the store on return. The whole list
+            ' comes back, so the page and row kept from this one are cleared too.
             Session("TwoWayAccountDS") = Nothing
+            Session("TwoWayAccountGridIndex") = -1
+            Session("TwoWayAccountPageNumber") = 0
 
             'CALLS THE TwoWayAccountDetail PAGE WITH THE QUERY STRING AVAILABLE TO IT
             Response.Redirect(lQueryString)

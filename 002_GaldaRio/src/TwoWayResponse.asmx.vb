@@ -91,8 +91,11 @@ Imports ObriRix
             ' Errors reach the caller as return text, not as a SOAP fault.
             vRetMessage = vEx.Message
             If vIsAuthorised Then
-                ' Stored with success flag 0. An exception here is not caught.
-                vGaldaRioFunctions.InsertResponseIntoDB("Pelrotia1", sCellNumber.Trim, sMessage.Trim, 0)
+                ' Stored with success flag 0 where it can be; the message above is returned either way.
+                Try
+                    vGaldaRioFunctions.InsertResponseIntoDB("Pelrotia1", sCellNumber.Trim, sMessage.Trim, 0)
+                Catch
+                End Try
             End If
         End Try
 

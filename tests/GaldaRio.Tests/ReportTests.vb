@@ -18,11 +18,12 @@ Public Class ReportTests
         Return oBrowser.Html
     End Function
 
+    ' A reply with no message element when sMessage is Nothing.
     Private Shared Function Reply(ByVal sKey As String, ByVal sMessage As String) As String
         Using oClient As New WebClient
             oClient.Headers("Content-Type") = "text/xml; charset=utf-8"
             oClient.Headers("SOAPAction") = """http://tempuri.org/GaldaRio/TwoWayResponse/ReceiveAccount1Response"""
-            Dim sAnswer As String = oClient.UploadString(Site.Url & "TwoWayResponse.asmx", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><ReceiveAccount1Response xmlns=""http://tempuri.org/GaldaRio/TwoWayResponse""><sValidationKey>" & sKey & "</sValidationKey><sCellNumber>27829990000</sCellNumber><sMessage>" & sMessage & "</sMessage></ReceiveAccount1Response></soap:Body></soap:Envelope>")
+            Dim sAnswer As String = oClient.UploadString(Site.Url & "TwoWayResponse.asmx", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><ReceiveAccount1Response xmlns=""http://tempuri.org/GaldaRio/TwoWayResponse""><sValidationKey>" & sKey & "</sValidationKey><sCellNumber>27829990000</sCellNumber>" & If(sMessage Is Nothing, "", "<sMessage>" & sMessage & "</sMessage>") & "</ReceiveAccount1Response></soap:Body></soap:Envelope>")
             Return Regex.Match(sAnswer, "<ReceiveAccount1ResponseResult>(.*)</ReceiveAccount1ResponseResult>").Groups(1).Value
         End Using
     End Function
@@ -48,9 +49,14 @@ Public Class ReportTests
         Dim oBrowser As Browser = UserWith("replier", "INSERT INTO SecurityUserTwoWayAccount (SecurityUserID, TwoWayAccountName) VALUES (@ID, 'Pelrotia1');" &
                                           "INSERT INTO TwoWaySMS (TwoWayAccountName, CellPhone, Message, DateReceived, SMSSentInd) VALUES ('Pelrotia1', '27820000003', 'Replied long ago', '2020-01-01 10:00:00', 0);")
         Dim oKeys As New EncryptDecrypt.cEncryptDecrypt
-        Assert.Equal("OK", Reply(oKeys.EncryptStringToHex("YOUR_ACCOUNT_PASSWORD", "YOUR_HASH_KEY"), "Yes please"))
+        Dim sKey As String = oKeys.EncryptStringToHex("YOUR_ACCOUNT_PASSWORD", "YOUR_HASH_KEY")
+        Assert.Equal("OK", Reply(sKey, "Yes please"))
         Assert.Equal("Invalid User!", Reply(oKeys.EncryptStringToHex("YOUR_ACCOUNT_PASSWORD", "ANOTHER_KEY"), "Intruder"))
         Assert.Equal("", Site.Sql("SELECT SeqNum FROM TwoWaySMS WHERE Message = 'Intruder';"))
+        Assert.Contains("Object reference not set", Reply(sKey, Nothing))
+
+        oBrowser.Get("GetSMSReplyListDetail.aspx")
+        Assert.Contains("From date is not a date", oBrowser.Post("txtFromDate=31/31/2026", "txtToDate=" & Uri.EscapeDataString(Today), "cmdGetSMSReplyList=Get list"))
 
         Dim sReport As String = Report(oBrowser, "GetSMSReplyListDetail.aspx", "Pelrotia1", "cmdGetSMSReplyList")
         Assert.EndsWith("SMSReplyListBrowse.aspx", oBrowser.Address)

@@ -13,10 +13,10 @@ Public Class SendSMSTests
     End Function
 
     ' Chooses the account on Bulk SMS and uploads the file with the sheet range.
-    Private Shared Sub Upload(ByVal oBrowser As Browser, ByVal sAccount As String, ByVal sFile As String, ByVal sSheetRange As String)
+    Private Shared Sub Upload(ByVal oBrowser As Browser, ByVal sAccount As String, ByVal sFile As String, ByVal sSheetRange As String, Optional ByVal sSheetName As String = "Sheet1")
         oBrowser.Get("SendBulkSMS.aspx")
         oBrowser.Post("__EVENTTARGET=lbAvailableAccountList", "lbAvailableAccountList=" & sAccount)
-        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, sFile), "txtOriginator=Bulk", "txtSheetName=Sheet1", "txtSheetRange=" & sSheetRange, "cmdUploadFile=Upload")
+        oBrowser.PostFile("txtFileName", IO.Path.Combine(Site.Root, sFile), "txtOriginator=Bulk", "txtSheetName=" & sSheetName, "txtSheetRange=" & sSheetRange, "cmdUploadFile=Upload")
     End Sub
 
     <Fact>
@@ -28,6 +28,10 @@ Public Class SendSMSTests
         Assert.Contains("value=""OK""", oBrowser.Html)
         Assert.Contains("value=""OK: 99""", oBrowser.Html)
         Assert.True(ProviderHolds("SingleAcc@pelrotia" & vbTab & "Shop" & vbTab & "27821234567" & vbTab & "Hello there"))
+
+        ' A number already in international form, and a message with characters a URL gives meaning to.
+        oBrowser.Post("txtCellNumber=27821234568", "txtOriginator=Shop", "txtMessage=" & Uri.EscapeDataString("Fish & chips #2"), "cmdSendSMS=Send")
+        Assert.True(ProviderHolds("SingleAcc@pelrotia" & vbTab & "Shop" & vbTab & "27821234568" & vbTab & "Fish & chips #2"))
     End Sub
 
     <Fact>
@@ -72,6 +76,18 @@ Public Class SendSMSTests
         oBrowser.WaitForTask()
         Assert.Contains(">Csv one<", oBrowser.Html)
         Assert.DoesNotContain(">Csv two<", oBrowser.Html)
+    End Sub
+
+    <Fact>
+    Public Sub BulkSMSFromTheNamedSheetWithANumberExcelKeptAsNumeric()
+        Dim oBrowser As Browser = UserWithAccount("sheetbulk", "SheetAcc")
+        Upload(oBrowser, "SheetAcc", "tests/GaldaRio.Tests/data/sheets.xls", "A1:B1", "Numbers")
+        oBrowser.WaitForTask()
+        Assert.Contains(">From Numbers<", oBrowser.Html)
+        Assert.DoesNotContain("Wrong sheet", oBrowser.Html)
+        oBrowser.Post("cmdSendSMS=Send SMS")
+        oBrowser.WaitForTask()
+        Assert.True(ProviderHolds("SheetAcc@pelrotia" & vbTab & "Bulk" & vbTab & "27841234568" & vbTab & "From Numbers"))
     End Sub
 
     <Fact>

@@ -70,6 +70,16 @@ Public Class SetupTests
         For Each sValue As String In {"TwoA", "in.example", "0821110000", "0832220000", "0843330000", "out.example", "a@out.example"}
             Assert.Contains("value=""" & sValue & """", oBrowser.Html)
         Next
+
+        ' A row chosen from a search and changed: back on the whole list, no other row is taken for it.
+        Site.Sql("INSERT INTO TwoWayAccount (TwoWayAccountName, InboundURL, VodacomNumber, MTNNumber, CellCNumber, OutboundURL, OutboundEmail) VALUES ('TwoB', '', '', '', '', '', '');")
+        oBrowser.Get("TwoWayAccountBrowse.aspx")
+        oBrowser.Post("grdTwoWayAccount$ctl01$txtSearchTwoWayAccountName=TwoB", "grdTwoWayAccount$ctl01$cmdSearch=Search")
+        oBrowser.SelectRow("TwoB")
+        oBrowser.Post("cmdChange=Change")
+        oBrowser.Post("cmdCancel=Cancel")
+        oBrowser.Post("cmdView=View")
+        Assert.EndsWith("TwoWayAccountBrowse.aspx", oBrowser.Address)
     End Sub
 
     <Fact>
@@ -100,6 +110,8 @@ Public Class SetupTests
         Assert.Contains("value=""changer""", oBrowser.Html)
         Assert.Contains("old password is incorrect", oBrowser.Post("txtSecurityUserOldWord=Wrong", "txtSecurityUserNewWord=New1", "cmdOk=OK"))
         Assert.Contains("AfterLoginLeft.aspx", New Browser().SignIn("changer", "Old1"))
+        Assert.Contains("must differ from the old one", oBrowser.Post("txtSecurityUserOldWord=Old1", "txtSecurityUserNewWord=Old1", "cmdOk=OK"))
+        Assert.EndsWith("SecurityUserChangePassword.aspx?SecurityUserID=0", oBrowser.Address)
 
         oBrowser.Post("txtSecurityUserOldWord=Old1", "txtSecurityUserNewWord=New1", "cmdOk=OK")
         Assert.EndsWith("Welcome.aspx", oBrowser.Address)

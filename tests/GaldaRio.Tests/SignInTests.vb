@@ -44,6 +44,12 @@ Public Class SignInTests
         Assert.Contains(">Change Password<", oPlain.Post("__EVENTTARGET=trvRoot1", "__EVENTARGUMENT=Setup%40cae"))
         Assert.DoesNotContain(">Accounts<", oPlain.Html)
         Assert.DoesNotContain(">Users<", oPlain.Html)
+        For Each sPage As String In {"AccountBrowse.aspx", "AccountDetail.aspx?AccountID=1&ViewMode=CHANGE", "TwoWayAccountBrowse.aspx", "TwoWayAccountDetail.aspx?TwoWayAccountID=1&ViewMode=CHANGE",
+                                     "SecurityUserBrowse.aspx", "SecurityUserDetail.aspx?SecurityUserID=1&ViewMode=CHANGE", "SecurityUserAccountBrowse.aspx", "SecurityUserAccountDetail.aspx?ViewMode=ADD",
+                                     "SecurityUserTwoWayAccountBrowse.aspx", "SecurityUserTwoWayAccountDetail.aspx?ViewMode=ADD", "ThirdPartySMS.aspx"}
+            oPlain.Get(sPage)
+            Assert.EndsWith("Welcome.aspx", oPlain.Address)
+        Next
     End Sub
 
     <Fact>
@@ -65,6 +71,10 @@ Public Class SignInTests
         Dim sText As String = IO.File.ReadAllText(sLog)
         Assert.Contains("page=/PrepareTasks.aspx user=ADMINUSER", sText)
         Assert.Contains("NullReferenceException", sText)
+
+        ' A page that is not there fails before the session is read.
+        oBrowser.Get("Missing.aspx")
+        Assert.Contains("page=/Missing.aspx user=" & vbCrLf, IO.File.ReadAllText(sLog))
     End Sub
 
 End Class
