@@ -5,7 +5,7 @@
 # on http://127.0.0.1:8082/, until Ctrl-C stops them.
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
-site="$here/002_GaldaRio/src"
+site="$here/GaldaRio"
 run="$here/.run"
 export MONO_IOMAP=all
 dotnet build "$here/GaldaRio.slnx" -nologo -v q
@@ -19,7 +19,7 @@ fastcgi-mono-server4 /applications=/:"$site" /socket=tcp:127.0.0.1:9000 > "$run/
 pids+=($!)
 fastcgi-mono-server4 /applications=/:"$here/stubs/SmsGateway" /socket=tcp:127.0.0.1:9001 > "$run/gateway.log" 2>&1 &
 pids+=($!)
-fastcgi-mono-server4 /applications=/:"$here/001_GarteRel/example" /socket=tcp:127.0.0.1:9002 > "$run/example.log" 2>&1 &
+fastcgi-mono-server4 /applications=/:"$here/GarteRelExample" /socket=tcp:127.0.0.1:9002 > "$run/example.log" 2>&1 &
 pids+=($!)
 python3 -u -m smtpd -n -c DebuggingServer 127.0.0.1:2525 > "$run/mail.log" 2>&1 &
 pids+=($!)

@@ -3,7 +3,7 @@ Public Class Site
     Implements IDisposable
 
     Public Shared ReadOnly Root As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../.."))
-    Public Shared ReadOnly SiteFolder As String = IO.Path.Combine(Root, "002_GaldaRio/src")
+    Public Shared ReadOnly SiteFolder As String = IO.Path.Combine(Root, "GaldaRio")
     Public Shared ReadOnly MessageFile As String = IO.Path.Combine(Root, "stubs/SmsGateway/App_Data/messages.txt")
     Public Const Url As String = "http://127.0.0.1:8080/"
     Private ReadOnly _oProcess As Process
