@@ -88,11 +88,11 @@ Public Class SELREVOTree
 
     ''' <summary>
     ''' Handles postbacks built by m_tree_OnPostBackHRef and GetSubmitUrl. The argument is
-    ''' "action@key", for example "x@node1", giving action "x" and key "node1".
+    ''' "key@action", for example "node1@sel", giving key "node1" and action "sel".
     ''' </summary>
     Public Sub RaisePostBackEvent(ByVal eventArgument As String) Implements System.Web.UI.IPostBackEventHandler.RaisePostBackEvent
-        ' Only the first two tokens are read and any further ones are ignored. With no "@", sKey
-        ' stays Nothing. An empty argument gives an empty action and a Nothing key.
+        ' Only the first two tokens are read and any further ones are ignored. With no "@",
+        ' sAction stays Nothing. An empty argument gives an empty key and a Nothing action.
         Dim i As Integer = 0
         Dim sKey As String
         Dim sAction As String
@@ -101,9 +101,9 @@ Public Class SELREVOTree
         For Each token In tokens
             Select Case i
                 Case 0
-                    sAction = token
-                Case 1
                     sKey = token
+                Case 1
+                    sAction = token
             End Select
             i = i + 1
         Next
@@ -114,7 +114,7 @@ Public Class SELREVOTree
         ' Posted form values go to the tree before the action runs, so the action sees this
         ' request's values.
         m_tree.HandleFormData(Page.Request)
-        m_tree.HandleActions(sAction, sKey)
+        m_tree.HandleActions(sKey, sAction)
     End Sub
 
 #End Region
