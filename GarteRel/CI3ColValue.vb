@@ -226,23 +226,23 @@ Public Class CI3ColValue
         ' The control type is taken from the header, not from the custom type.
         Select Case m_col.ColumnType
             Case CI3Tree.enumColumnType.eColCheckBox
-                sCtrl = "chkbox"
+                sCtrl = CI3Tree.SELREVO_CTRL_CHECKBOX
             Case CI3Tree.enumColumnType.eColComboBox
-                sCtrl = "cmbbox"
+                sCtrl = CI3Tree.SELREVO_CTRL_COMBOBOX
             Case CI3Tree.enumColumnType.eColTextBox
-                sCtrl = "txtbox"
+                sCtrl = CI3Tree.SELREVO_CTRL_TEXTBOX
             Case CI3Tree.enumColumnType.eColOption
-                sCtrl = "optbtn"
+                sCtrl = CI3Tree.SELREVO_CTRL_OPTIONBTN
         End Select
 
-        Return "__SELREVO__@" & sCtrl & "@" & m_itm.Key & "@" & Convert.ToString(m_col.No)
+        Return CI3Tree.SELREVO_CTRL_PREFIX & CI3Tree.SELREVO_SEP & sCtrl & CI3Tree.SELREVO_SEP & m_itm.Key & CI3Tree.SELREVO_SEP & Convert.ToString(m_col.No)
     End Function
 
     Private Function GetOnChangeScript() As String
 
         ' When bSaveOnChange is set, a change posts back a "chn" event with the row's item key.
         If m_bSaveOnChange Then
-            Return "onchange=""" & m_itm.Tree.MakePostBackHRef("chn", m_itm.Key) & """"
+            Return "onchange=""" & m_itm.Tree.MakePostBackHRef(CI3Tree.SELREVO_ACTION_CHANGE, m_itm.Key) & """"
         Else
             Return ""
         End If

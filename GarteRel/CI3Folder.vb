@@ -128,13 +128,13 @@ Public Class CI3Folder
             ' event on the caption.
             sTD1 = CHtml.Cell("", "2%", "", CHtml.HALIGN.HALIGN_CENTER, CHtml.VALIGN.VALIGN_MIDDLE, 0, 0) & _
                         sSpaces & _
-                        CHtml.Link("javascript:" & Me.m_tree.MakePostBackHRef("cae", m_sKey), "", "") & _
+                        CHtml.Link("javascript:" & Me.m_tree.MakePostBackHRef(CI3Tree.SELREVO_ACTION_COLLAPSEEXPAND, m_sKey), "", "") & _
                         sImage & _
                         CHtml._Link & _
                    CHtml._Cell
 
             sTD2 = CHtml.Cell(m_sTDClass, "100%", "", CHtml.HALIGN.HALIGN_CENTER, CHtml.VALIGN.VALIGN_MIDDLE, 0, 0) & _
-                        CHtml.Link("javascript:" & Me.m_tree.MakePostBackHRef("sel", m_sKey), sClass, "") & _
+                        CHtml.Link("javascript:" & Me.m_tree.MakePostBackHRef(CI3Tree.SELREVO_ACTION_SELECT, m_sKey), sClass, "") & _
                         HttpUtility.HtmlEncode(m_sCaption) & _
                         CHtml._Link & _
                    CHtml._Cell

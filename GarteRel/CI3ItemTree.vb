@@ -113,10 +113,9 @@ Public Class CI3ItemTree
             If m_tree.TreeStyle = CI3Tree.enumTreeStyle.eTreeCheckBox Then
                 ' The key is placed between "@" separators in the checkbox id, so a key that
                 ' contains "@" makes the id ambiguous.
-                Dim chkbox As Object = "__I3HCHECK__@chkbox@" & m_sKey & "@" & Convert.ToString(0)
                 sTD1 = CHtml.Cell("", "2%", "", CHtml.HALIGN.HALIGN_CENTER, CHtml.VALIGN.VALIGN_MIDDLE, 0, 0) & _
                             sSpaces & _
-                            CHtml.CheckBox(chkbox, _
+                            CHtml.CheckBox(CI3Tree.SELREVO_CTRL_PREFIXCHECK & CI3Tree.SELREVO_SEP & CI3Tree.SELREVO_CTRL_CHECKBOX & CI3Tree.SELREVO_SEP & m_sKey & CI3Tree.SELREVO_SEP & "0", _
                                 m_bChecked, "", "") & _
                        CHtml._Cell & _
                        CHtml.Cell("", "2%", "", CHtml.HALIGN.HALIGN_CENTER, CHtml.VALIGN.VALIGN_MIDDLE, 0, 0) & _

@@ -96,7 +96,7 @@ Public Class SELREVOTree
         Dim i As Integer = 0
         Dim sKey As String
         Dim sAction As String
-        Dim tokens() As String = eventArgument.Split("@".ToCharArray())
+        Dim tokens() As String = eventArgument.Split(CI3Tree.SELREVO_SEP.ToCharArray())
         Dim token As String
         For Each token In tokens
             Select Case i
