@@ -129,11 +129,11 @@ Public Class CI3ColHeader
     ''' </summary>
     Public Function EnumComboItem() As Boolean
         If m_eColumnType <> CI3Tree.enumColumnType.eColComboBox Then
-            Return Nothing
+            Return False
         End If
 
         If m_comboitems.Count = 0 Then
-            Return Nothing
+            Return False
         Else
             m_nIndex = 0
             Return True
@@ -158,9 +158,7 @@ Public Class CI3ColHeader
         If m_nIndex < m_comboitems.Count Then
             Return True
         Else
-            ' Returning Nothing from a Boolean function yields False, which ends the caller's
-            ' loop.
-            Return Nothing
+            Return False
         End If
     End Function
 

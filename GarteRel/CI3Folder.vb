@@ -99,12 +99,8 @@ Public Class CI3Folder
 
         If m_bIsVisible = True Then
 
-            For i = 0 To m_nLevel - 1
-                If i = 0 Then
-                    sSpaces = sSpaces
-                Else
-                    sSpaces &= CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space
-                End If
+            For i = 1 To m_nLevel - 1
+                sSpaces &= CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space
             Next i
 
             ' The empty icon appears only after the children have been loaded and none were found.

@@ -30,9 +30,7 @@ Public Class CI3ItemGrid
         ' An index out of range returns Nothing instead of raising an error.
         If nCol < 0 Or nCol >= m_values.Count Then Return Nothing
 
-        Dim val As CI3ColValue
-        val = CType(m_values(nCol), CI3ColValue)
-        Return val
+        Return CType(m_values(nCol), CI3ColValue)
     End Function
 
     Public Overrides Function GetNodeType() As CI3Tree.enumNodeType

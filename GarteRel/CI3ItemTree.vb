@@ -95,12 +95,8 @@ Public Class CI3ItemTree
 
             ' Indentation adds five non-breaking spaces per level above 1. For example, Level 3
             ' gets 10 spaces.
-            For i = 0 To m_nLevel - 1
-                If i = 0 Then
-                    sSpaces = sSpaces
-                Else
-                    sSpaces &= CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space
-                End If
+            For i = 1 To m_nLevel - 1
+                sSpaces &= CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space & CHtml.Space
             Next i
 
             'Selected or not
