@@ -459,7 +459,7 @@ Public Class CI3Tree
 
 #Region "Friend functions & methods"
     Friend Function GetHtml(ByRef req As HttpRequest) As String
-        Dim sTree, sGrid, sGridTable, sGridType, sFooter As String
+        Dim sTree, sGrid, sGridTable, sGridType As String
         Dim grid As CI3Grid
         ' Without a root there is no output.
         If (m_fldRoot Is Nothing) Then Return ""
@@ -482,7 +482,7 @@ Public Class CI3Tree
             End If
             ' When the folder has no grid, sGridType is Nothing and concatenates as empty, so an
             ' empty grid table is still rendered.
-            sGridTable = CHtml.Table(m_sCssGridTable, "100%", "", CHtml.HALIGN.HALIGN_CENTER) & sFooter & sGridType & CHtml._Table()
+            sGridTable = CHtml.Table(m_sCssGridTable, "100%", "", CHtml.HALIGN.HALIGN_CENTER) & sGridType & CHtml._Table()
 
             'explorer style means show both folder & grid contents
             sGrid = CHtml.Table(m_sCssTable, "100%", "", CHtml.HALIGN.HALIGN_CENTER) & CHtml.Row() & _
