@@ -88,7 +88,6 @@ Public Class AccountDetail
                 Me._nAccountID = CType(oDataRow("AccountID"), Integer)
                 Me._sAccountName = CType(oDataRow("AccountName"), String)
             Next
-        Else
         End If
 
         Exit Sub
@@ -131,7 +130,6 @@ FinallyProc:
                 ' A Nothing name is stored as an empty string.
                 oOleDbCommand.Parameters.AddWithValue("@AccountName", If(Me._sAccountName, ""))
                 oOleDbCommand.ExecuteNonQuery()
-            Else
             End If
 
             oOleDbCommand.Dispose()
@@ -177,7 +175,6 @@ FinallyProc:
             oOleDbCommand.CommandType = CommandType.Text
             oOleDbCommand.Parameters.AddWithValue("@AccountName", If(Me._sAccountName, ""))
             oOleDbCommand.ExecuteNonQuery()
-        Else
         End If
 
         oOleDbCommand.Dispose()

@@ -126,7 +126,6 @@ Public Class AfterLoginLeft
                 Me._nUserID = CType(oDataRow("SecurityUserID"), Long)
                 Me._sUserLongName = CType(oDataRow("SecurityUserLongName"), String)
             Next
-        Else
         End If
 
         Exit Sub

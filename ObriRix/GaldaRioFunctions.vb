@@ -46,17 +46,14 @@ Public Class GaldaRioFunctions
 
     Public Function OpenOleDBConnection() As OleDbConnection
         Dim sConnection As String
-        Dim bSuccessful As Boolean
 
         Try
-            bSuccessful = True
             sConnection = "Provider=Microsoft.Jet.OLEDB.4.0;"
             sConnection = sConnection & "Data Source = " & ConfigurationSettings.AppSettings("Database") & ";"
             sConnection = sConnection & "Jet OLEDB:Database Password=<DATABASE_PASSWORD>;"
 
             OpenOleDBConnection = New OleDbConnection(sConnection)
             OpenOleDBConnection.Open()
-            If bSuccessful Then OpenOleDBConnection = OpenOleDBConnection
         Catch ex As Exception
             Throw New Exception("Error opening database", ex)
         End Try

@@ -10,7 +10,7 @@ Public Class SecurityUserAccountBrowse
     Public Sub DeleteRecord(ByVal nSecurityUserAccountID As Long)
         Dim cn As New OleDbConnection
         Dim cmUpdate As New OleDbCommand
-        Dim des As New GaldaRioFunctions()
+        Dim objFunc As New GaldaRioFunctions()
         Dim sSQLCommand As String = ""
 
         sSQLCommand += "DELETE FROM SecurityUserAccount "
@@ -19,7 +19,7 @@ Public Class SecurityUserAccountBrowse
         sSQLCommand += " WHERE SecurityUserAccountID = " & nSecurityUserAccountID
 
         'Open the Connection
-        cn = des.OpenOleDBConnection()
+        cn = objFunc.OpenOleDBConnection()
 
         'Define the Command Object
         cmUpdate.Connection = cn
@@ -30,7 +30,7 @@ Public Class SecurityUserAccountBrowse
         Try
             cmUpdate.ExecuteNonQuery()
         Catch
-            des.CloseSQLServerConnection(cn)
+            objFunc.CloseSQLServerConnection(cn)
             Throw
         End Try
 
@@ -39,7 +39,7 @@ Public Class SecurityUserAccountBrowse
         cmUpdate = Nothing
 
         'Close the Connection
-        des.CloseSQLServerConnection(cn)
+        objFunc.CloseSQLServerConnection(cn)
         cn = Nothing
 
     End Sub
@@ -52,7 +52,7 @@ Public Class SecurityUserAccountBrowse
         Dim ds As DataSet
         Dim cm As OleDbCommand
         Dim da As OleDbDataAdapter
-        Dim des As New GaldaRioFunctions()
+        Dim objFunc As New GaldaRioFunctions()
         Dim sSQLCommand As String = ""
         Dim aParams As New ArrayList
         Dim i As Integer
@@ -66,7 +66,7 @@ Public Class SecurityUserAccountBrowse
         sSQLCommand += " WHERE SUA.SecurityUserID = SU.SecurityUserID "
         If sSecurityUserID <> "" Then
             sSQLCommand += "   AND SUA.SecurityUserID = ? "
-            aParams.Add(des.StripHyphen(sSecurityUserID, "N"))
+            aParams.Add(objFunc.StripHyphen(sSecurityUserID, "N"))
         Else
             ' Without a user ID no rows match, but Fill still returns a DataSet with the result
             ' columns.
@@ -80,7 +80,7 @@ Public Class SecurityUserAccountBrowse
         sSQLCommand += "       SUA.SecurityUserID "
 
         'Open the Database
-        cn = des.OpenOleDBConnection()
+        cn = objFunc.OpenOleDBConnection()
 
         'Establish a new Command Object and Add Parameters
         cm = New OleDbCommand(sSQLCommand, cn)
@@ -95,7 +95,7 @@ Public Class SecurityUserAccountBrowse
         Try
             da.Fill(ds)
         Catch
-            des.CloseSQLServerConnection(cn)
+            objFunc.CloseSQLServerConnection(cn)
             Throw
         End Try
 
@@ -106,7 +106,7 @@ Public Class SecurityUserAccountBrowse
         cm = Nothing
 
         'Close the Connection
-        des.CloseSQLServerConnection(cn)
+        objFunc.CloseSQLServerConnection(cn)
         cn = Nothing
 
         'Return Dataset

@@ -41,7 +41,7 @@ Public Class SecurityUserAccountDetail
     Public Sub AddRecord()
         Dim cn As New OleDbConnection
         Dim cmUpdate As New OleDbCommand
-        Dim des As New GaldaRioFunctions()
+        Dim objFunc As New GaldaRioFunctions()
 
         ' Any error jumps to PROC_ERR, which closes the command and connection and raises the error
         ' again, so the caller is told the insert failed.
@@ -50,7 +50,7 @@ Public Class SecurityUserAccountDetail
         Dim sSQLCommand As String
 
         'Open the Connection
-        cn = des.OpenOleDBConnection()
+        cn = objFunc.OpenOleDBConnection()
 
         ' When no connection comes back, the insert is skipped but the cleanup below still runs.
         If Not cn Is Nothing Then
@@ -71,7 +71,7 @@ Public Class SecurityUserAccountDetail
             cmUpdate.CommandType = CommandType.Text
             ' Parameters must follow the order of the ? markers. The ID goes through the same
             ' StripHyphen call the account browse query uses, so stored and searched IDs match.
-            cmUpdate.Parameters.Add(New OleDbParameter("SecurityUserID", des.StripHyphen(_sSecurityUserID, "N")))
+            cmUpdate.Parameters.Add(New OleDbParameter("SecurityUserID", objFunc.StripHyphen(_sSecurityUserID, "N")))
             ' Appending "" turns a Nothing name into an empty string.
             cmUpdate.Parameters.Add(New OleDbParameter("AccountName", _sAccountName & ""))
 
@@ -85,7 +85,7 @@ Public Class SecurityUserAccountDetail
         cmUpdate = Nothing
 
         'Close the Connection
-        des.CloseSQLServerConnection(cn)
+        objFunc.CloseSQLServerConnection(cn)
         cn = Nothing
 
         Exit Sub
@@ -96,7 +96,7 @@ PROC_ERR:
         cmUpdate = Nothing
 
         'Close the Connection
-        des.CloseSQLServerConnection(cn)
+        objFunc.CloseSQLServerConnection(cn)
         cn = Nothing
         Throw Err.GetException()
 

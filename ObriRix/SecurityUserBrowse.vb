@@ -10,7 +10,7 @@ Public Class SecurityUserBrowse
     Public Sub DeleteRecord(ByVal nSecurityUserID As Long)
         Dim cn As New OleDbConnection
         Dim cmUpdate As New OleDbCommand
-        Dim des As New GaldaRioFunctions()
+        Dim objFunc As New GaldaRioFunctions()
         Dim sSQLCommand As String = ""
 
         sSQLCommand += "DELETE FROM SecurityUser "
@@ -19,7 +19,7 @@ Public Class SecurityUserBrowse
         sSQLCommand += " WHERE SecurityUserID = " & nSecurityUserID
 
         'Open the Connection
-        cn = des.OpenOleDBConnection()
+        cn = objFunc.OpenOleDBConnection()
 
         'Define the Command Object
         cmUpdate.Connection = cn
@@ -30,7 +30,7 @@ Public Class SecurityUserBrowse
         Try
             cmUpdate.ExecuteNonQuery()
         Catch
-            des.CloseSQLServerConnection(cn)
+            objFunc.CloseSQLServerConnection(cn)
             Throw
         End Try
 
@@ -39,7 +39,7 @@ Public Class SecurityUserBrowse
         cmUpdate = Nothing
 
         'Close the Connection
-        des.CloseSQLServerConnection(cn)
+        objFunc.CloseSQLServerConnection(cn)
         cn = Nothing
 
     End Sub
@@ -53,7 +53,7 @@ Public Class SecurityUserBrowse
         Dim ds As DataSet
         Dim cm As OleDbCommand
         Dim da As OleDbDataAdapter
-        Dim des As New GaldaRioFunctions()
+        Dim objFunc As New GaldaRioFunctions()
         Dim sSQLCommand As String = ""
         Dim aParams As New ArrayList
         Dim i As Integer
@@ -95,7 +95,7 @@ Public Class SecurityUserBrowse
         sSQLCommand += " ORDER BY SecurityUserID "
 
         'Open the Database
-        cn = des.OpenOleDBConnection()
+        cn = objFunc.OpenOleDBConnection()
 
         'Establish a new Command Object and Add Parameters
         cm = New OleDbCommand(sSQLCommand, cn)
@@ -111,7 +111,7 @@ Public Class SecurityUserBrowse
         Try
             da.Fill(ds)
         Catch
-            des.CloseSQLServerConnection(cn)
+            objFunc.CloseSQLServerConnection(cn)
             Throw
         End Try
 
@@ -122,7 +122,7 @@ Public Class SecurityUserBrowse
         cm = Nothing
 
         'Close the Connection
-        des.CloseSQLServerConnection(cn)
+        objFunc.CloseSQLServerConnection(cn)
         cn = Nothing
 
         'Return Dataset
