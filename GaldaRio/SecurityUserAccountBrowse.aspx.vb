@@ -226,14 +226,11 @@ Public Class SecurityUserAccountBrowse
 
     Private Sub grdSecurityUserAccount_DeleteCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles grdSecurityUserAccount.DeleteCommand
         Dim liSecurityUserAccountID As Long
-        Dim lotransGroup As ObriRix.SecurityUserAccountBrowse
 
         ' First get the Security User ID key of the row to delete
         liSecurityUserAccountID = Convert.ToInt32(grdSecurityUserAccount.DataKeys(e.Item.ItemIndex))
 
-        lotransGroup = moSecurityUserAccountBrowse
-
-        With lotransGroup
+        With moSecurityUserAccountBrowse
             .DeleteRecord(liSecurityUserAccountID)
 
             ' Get the latest version of the DataSet from the database to update the grid
@@ -241,7 +238,6 @@ Public Class SecurityUserAccountBrowse
             SecurityUserAccountDS = .PopulateDataset(Me.txtSearchSecurityUserID.Text.Trim(), "")
             Session("SecurityUserAccountDS") = SecurityUserAccountDS
         End With
-        lotransGroup = Nothing
 
         ' Rebind the grid to reflect the changes in the datastore
         BindGrid()
