@@ -93,14 +93,14 @@ Public Class SecurityUserBrowse
                 Session("SecurityUserGridIndex") = nIndex
                 Session("SecurityUserPageNumber") = grdSecurityUser.CurrentPageIndex
             Case "Search"
-                Dim nSearchSecurityUserName, nSearchSecurityUserLongName, nSearchSecurityUserEmailAddress, nSearchSecurityUserCellNumber, nSearchTimeSheetHoursActive As String
-                nSearchSecurityUserName = CType(e.Item.FindControl("txtSearchSecurityUserName"), TextBox).Text.Trim
-                nSearchSecurityUserLongName = CType(e.Item.FindControl("txtSearchSecurityUserLongName"), TextBox).Text.Trim
-                nSearchSecurityUserEmailAddress = CType(e.Item.FindControl("txtSearchSecurityUserEmailAddress"), TextBox).Text.Trim
-                nSearchSecurityUserCellNumber = CType(e.Item.FindControl("txtSearchSecurityUserCellNumber"), TextBox).Text.Trim
-                nSearchTimeSheetHoursActive = CType(e.Item.FindControl("txtSearchIsActive"), TextBox).Text.Trim
+                Dim sSearchSecurityUserName, sSearchSecurityUserLongName, sSearchSecurityUserEmailAddress, sSearchSecurityUserCellNumber, sSearchIsActive As String
+                sSearchSecurityUserName = CType(e.Item.FindControl("txtSearchSecurityUserName"), TextBox).Text.Trim
+                sSearchSecurityUserLongName = CType(e.Item.FindControl("txtSearchSecurityUserLongName"), TextBox).Text.Trim
+                sSearchSecurityUserEmailAddress = CType(e.Item.FindControl("txtSearchSecurityUserEmailAddress"), TextBox).Text.Trim
+                sSearchSecurityUserCellNumber = CType(e.Item.FindControl("txtSearchSecurityUserCellNumber"), TextBox).Text.Trim
+                sSearchIsActive = CType(e.Item.FindControl("txtSearchIsActive"), TextBox).Text.Trim
                 With moSecurityUserBrowse
-                    SecurityUserDS = .PopulateDataset(nSearchSecurityUserName, nSearchSecurityUserLongName, nSearchSecurityUserEmailAddress, nSearchSecurityUserCellNumber, nSearchTimeSheetHoursActive)
+                    SecurityUserDS = .PopulateDataset(sSearchSecurityUserName, sSearchSecurityUserLongName, sSearchSecurityUserEmailAddress, sSearchSecurityUserCellNumber, sSearchIsActive)
                     Session("SecurityUserDS") = SecurityUserDS
                     grdSecurityUser.CurrentPageIndex = 0
                     grdSecurityUser.SelectedIndex = -1

@@ -14,7 +14,7 @@
           <asp:RequiredFieldValidator id="reqTwoWayAccountName" runat="server" ControlToValidate="txtTwoWayAccountName" ErrorMessage="Name is required">*</asp:RequiredFieldValidator></td></tr>
       <tr><td><asp:Label id="lblInboundURL" runat="server" Text="Inbound URL" /></td>
         <td><asp:TextBox id="txtInboundURL" runat="server" />
-          <asp:RequiredFieldValidator id="reqInboubdURL" runat="server" ControlToValidate="txtInboundURL" ErrorMessage="Inbound URL is required">*</asp:RequiredFieldValidator></td></tr>
+          <asp:RequiredFieldValidator id="reqInboundURL" runat="server" ControlToValidate="txtInboundURL" ErrorMessage="Inbound URL is required">*</asp:RequiredFieldValidator></td></tr>
       <tr><td><asp:Label id="lblVodacomNumber" runat="server" Text="Vodacom number" /></td>
         <td><asp:TextBox id="txtVodacomNumber" runat="server" />
           <asp:RequiredFieldValidator id="reqVodacomNumber" runat="server" ControlToValidate="txtVodacomNumber" ErrorMessage="Vodacom number is required">*</asp:RequiredFieldValidator></td></tr>

@@ -23,7 +23,7 @@ Public Class TwoWayAccountDetail
     Protected WithEvents reqMTNNumber As System.Web.UI.WebControls.RequiredFieldValidator
     Protected WithEvents txtMTNNumber As System.Web.UI.WebControls.TextBox
     Protected WithEvents lblInboundURL As System.Web.UI.WebControls.Label
-    Protected WithEvents reqInboubdURL As System.Web.UI.WebControls.RequiredFieldValidator
+    Protected WithEvents reqInboundURL As System.Web.UI.WebControls.RequiredFieldValidator
     Protected WithEvents lblCellCNumber As System.Web.UI.WebControls.Label
     Protected WithEvents reqCellCNumber As System.Web.UI.WebControls.RequiredFieldValidator
     Protected WithEvents txtCellCNumber As System.Web.UI.WebControls.TextBox

@@ -50,7 +50,7 @@ Imports ObriRix
     <WebMethod()> Public Function ReceiveAccount1Response(ByVal sValidationKey As String, ByVal sCellNumber As String, ByVal sMessage As String) As String
         Dim vRetMessage As String
         Dim vStatusMsg As String
-        Dim vsPsswdHash As String
+        Dim vsPassword As String
         Dim vIsAuthorised As Boolean = False
 
         Dim vHashKey As String
@@ -61,9 +61,9 @@ Imports ObriRix
             With vEncrypt
                 ' The caller sends the account password encrypted and hex-encoded. It must decrypt
                 ' to exactly the expected password.
-                vsPsswdHash = .DecryptStringFromHex(sValidationKey, vHashKey)
+                vsPassword = .DecryptStringFromHex(sValidationKey, vHashKey)
 
-                If StrComp(vsPsswdHash, "YOUR_ACCOUNT_PASSWORD") <> 0 Then
+                If StrComp(vsPassword, "YOUR_ACCOUNT_PASSWORD") <> 0 Then
                     'Not authorised user
                     vRetMessage = "Invalid User!"
 
