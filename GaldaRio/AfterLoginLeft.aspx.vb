@@ -25,7 +25,7 @@ Public Class AfterLoginLeft
 #End Region
 
     Private nNodeFound As New TreeNode
-    Private moALLeft As New ObriRix.AfterLoginLeft
+    Private moAfterLoginLeft As New ObriRix.AfterLoginLeft
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Session("UserName") = "" Then
@@ -36,7 +36,7 @@ Public Class AfterLoginLeft
                 PrepareTreeView()
                 ShowHideControls(False)
                 Me.lblLogonMessage.Text = "Welcome"
-                With moALLeft
+                With moAfterLoginLeft
                     .UserName = Session("UserName")
                     .Password = Session("Password")
                     .SecurityUserName = Session("SecurityUserName")
@@ -50,8 +50,6 @@ Public Class AfterLoginLeft
             End If
 
 
-        End If
-        If Not IsPostBack Then 'In the original Page Load
         End If
     End Sub
     Private Sub AddNode(ByVal sText As String, ByVal sNewNodeName As String, ByVal sParentName As String, ByVal sNavigateURL As String, ByVal sTarget As String)
@@ -121,7 +119,7 @@ Public Class AfterLoginLeft
         AddNode("Logout", "trvLogout", "trvRoot", "ReloadLoginForms.aspx?Message=Logout", "")
     End Sub
 
-    Private Sub trvRoot1_OnShowTreeFolders1(ByVal sParentKey As String, ByRef aKey As System.Collections.ArrayList, ByRef aCaption As System.Collections.ArrayList, ByRef aTDClass As System.Collections.ArrayList, ByRef aAClass As System.Collections.ArrayList, ByRef aASelectedClass As System.Collections.ArrayList) Handles trvRoot1.OnShowTreeFolders
+    Private Sub trvRoot1_OnShowTreeFolders(ByVal sParentKey As String, ByRef aKey As System.Collections.ArrayList, ByRef aCaption As System.Collections.ArrayList, ByRef aTDClass As System.Collections.ArrayList, ByRef aAClass As System.Collections.ArrayList, ByRef aASelectedClass As System.Collections.ArrayList) Handles trvRoot1.OnShowTreeFolders
 
         If sParentKey = "MENU" Then
             aKey.Add("Setup")
