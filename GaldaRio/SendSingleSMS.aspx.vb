@@ -132,7 +132,7 @@ Public Class SendSingleSMS
         If lbAvailableAccountList.SelectedItem Is Nothing Then
             'Do nothing
         Else
-            sAccountName = CStr(Me.lbAvailableAccountList.SelectedItem.Text)
+            sAccountName = Me.lbAvailableAccountList.SelectedItem.Text
         End If
         Me.txtSelectedAccountName.Text = sAccountName.Trim
         GetAccountCredits()
