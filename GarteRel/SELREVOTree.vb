@@ -84,7 +84,7 @@ Public Class SELREVOTree
 
 #End Region
 
-#Region " Implementation of IPostBackHandler "
+#Region " Implementation of IPostBackEventHandler "
 
     ''' <summary>
     ''' Handles postbacks built by m_tree_OnPostBackHRef and GetSubmitUrl. The argument is
