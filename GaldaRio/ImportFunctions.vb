@@ -204,14 +204,14 @@ Public Class ImportFunctions
 
                 Next
 
-                .CloseSQLServerConnection(cnUBP)
+                .CloseOleDBConnection(cnUBP)
                 cnUBP = Nothing
             End With
 
 
         Catch Excep As Exception
             bSetupTableStructure = False
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Setup Table Structure Error")
 
         End Try
@@ -254,7 +254,7 @@ Public Class ImportFunctions
             cmUBP.CommandText = sCreate
             cmUBP.CommandType = CommandType.Text
             cmUBP.ExecuteNonQuery()
-            .CloseSQLServerConnection(cnUBP)
+            .CloseOleDBConnection(cnUBP)
         End With
 
         ' From here on, any error ends the function through RESUME2 and it returns False.
@@ -294,7 +294,7 @@ Public Class ImportFunctions
 
             cmUBP.Dispose()
             cmUBP = Nothing
-            .CloseSQLServerConnection(cnUBP)
+            .CloseOleDBConnection(cnUBP)
             cnUBP = Nothing
 
         End With
@@ -309,7 +309,7 @@ RESUME2:
         MsgBox(Err.Description, MsgBoxStyle.Critical, "Create Table Error")
         cmUBP.Dispose()
         cmUBP = Nothing
-        LusFunctions.CloseSQLServerConnection(cnUBP)
+        LusFunctions.CloseOleDBConnection(cnUBP)
         LusFunctions = Nothing
 
     End Function
@@ -363,7 +363,7 @@ RESUME2:
 
             cmUBP.Dispose()
             cmUBP = Nothing
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             cnUBP = Nothing
 
         Catch Excep As Exception
@@ -371,7 +371,7 @@ RESUME2:
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Append extra Fields Error")
             cmUBP.Dispose()
             cmUBP = Nothing
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             cnUBP = Nothing
         End Try
     End Function
@@ -448,14 +448,14 @@ RESUME2:
                 cmUBP.Dispose()
                 cmUBP = Nothing
 
-                LusFunctions.CloseSQLServerConnection(cnUBP)
+                LusFunctions.CloseOleDBConnection(cnUBP)
                 cnUBP = Nothing
             End If
 
 
         Catch Excep As Exception
             bValidateBankAccounts = False
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Validate Bank Account Error")
         End Try
 
@@ -600,7 +600,7 @@ RESUME2:
 
                 cmUBP.Dispose()
                 cmUBP = Nothing
-                LusFunctions.CloseSQLServerConnection(cnUBP)
+                LusFunctions.CloseOleDBConnection(cnUBP)
                 LusFunctions = Nothing
             End If
 
@@ -608,7 +608,7 @@ RESUME2:
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Import Fixed Length Data String Error")
             cmUBP.Dispose()
             cmUBP = Nothing
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             LusFunctions = Nothing
         End Try
 
@@ -656,7 +656,7 @@ RESUME2:
 
                 cmUBP.Dispose()
                 cmUBP = Nothing
-                LusFunctions.CloseSQLServerConnection(cnUBP)
+                LusFunctions.CloseOleDBConnection(cnUBP)
                 LusFunctions = Nothing
             End If
 
@@ -664,7 +664,7 @@ RESUME2:
             MsgBox(Excep.Message, MsgBoxStyle.Critical, "Update Temp Table Error")
             cmUBP.Dispose()
             cmUBP = Nothing
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             LusFunctions = Nothing
         End Try
 
@@ -699,7 +699,7 @@ RESUME2:
             daUBP = Nothing
             cmUBP.Dispose()
             cmUBP = Nothing
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             cnUBP = Nothing
 
             GetFileRecordCount = 0
@@ -745,14 +745,14 @@ RESUME2:
             Try
                 daUBP.Fill(dsUBP)
             Catch
-                LusFunctions.CloseSQLServerConnection(cnUBP)
+                LusFunctions.CloseOleDBConnection(cnUBP)
                 Throw
             End Try
             daUBP.Dispose()
             daUBP = Nothing
             cmUBP.Dispose()
             cmUBP = Nothing
-            LusFunctions.CloseSQLServerConnection(cnUBP)
+            LusFunctions.CloseOleDBConnection(cnUBP)
             cnUBP = Nothing
 
             GetFileTotal = 0

@@ -237,7 +237,7 @@ Public Class PrepareTasks
 
                     oDSContactsFileData = Nothing
 
-                    .CloseSQLServerConnection(oDBConnection)
+                    .CloseOleDBConnection(oDBConnection)
                     oDBConnection = Nothing
 
                 End If
@@ -252,7 +252,7 @@ Public Class PrepareTasks
 
         Catch Ex As Exception
             If Not (_exr Is Nothing) Then _exr.Dispose()
-            If Not (oDBConnection Is Nothing) Then oGaldaRioFunctions.CloseSQLServerConnection(oDBConnection)
+            If Not (oDBConnection Is Nothing) Then oGaldaRioFunctions.CloseOleDBConnection(oDBConnection)
             ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, Ex.Message)
         End Try
     End Sub
@@ -310,7 +310,7 @@ Public Class PrepareTasks
 
             oDS = Nothing
 
-            oGaldaRioFunctions.CloseSQLServerConnection(oDBConnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oDBConnection)
             oDBConnection = Nothing
 
             sSubTask = "SMSes sent successfully"
@@ -321,7 +321,7 @@ Public Class PrepareTasks
 
 
         Catch Ex As Exception
-            If Not (oDBConnection Is Nothing) Then oGaldaRioFunctions.CloseSQLServerConnection(oDBConnection)
+            If Not (oDBConnection Is Nothing) Then oGaldaRioFunctions.CloseOleDBConnection(oDBConnection)
             ProgressBar.AddTask(CType(Session("SecurityUserName"), String), sSubTask, Ex.Message)
         End Try
 

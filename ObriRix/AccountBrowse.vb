@@ -34,14 +34,14 @@ Public Class AccountBrowse
         Try
             oOleDbCommand.ExecuteNonQuery()
         Catch
-            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
             Throw
         End Try
 
         oOleDbCommand.Dispose()
         oOleDbCommand = Nothing
 
-        oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+        oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
         oOleDbconnection = Nothing
 
     End Sub
@@ -84,7 +84,7 @@ Public Class AccountBrowse
         Try
             oOleDbDataAdapter.Fill(oDataSet)
         Catch
-            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
             Throw
         End Try
         oOleDbDataAdapter.Dispose()
@@ -93,7 +93,7 @@ Public Class AccountBrowse
         oOleDbCommand.Dispose()
         oOleDbCommand = Nothing
 
-        oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+        oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
         oOleDbconnection = Nothing
 
         PopulateDataset = oDataSet

@@ -78,7 +78,7 @@ Public Class AccountDetail
             oOleDbCommand.Dispose()
             oOleDbCommand = Nothing
 
-            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
             oOleDbconnection = Nothing
 
             Dim oDataRow As DataRow
@@ -93,7 +93,7 @@ Public Class AccountDetail
         Exit Sub
 
 FinallyProc:
-        oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+        oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
         oOleDbconnection = Nothing
 
     End Sub
@@ -135,11 +135,11 @@ FinallyProc:
             oOleDbCommand.Dispose()
             oOleDbCommand = Nothing
 
-            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
             oOleDbconnection = Nothing
 
         Catch ex As Exception
-            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
             Throw New Exception("Error adding account", ex)
         End Try
 
@@ -180,7 +180,7 @@ FinallyProc:
         oOleDbCommand.Dispose()
         oOleDbCommand = Nothing
 
-        oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+        oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
         oOleDbconnection = Nothing
 
         Exit Sub
@@ -189,7 +189,7 @@ FinallyProc:
         oOleDbCommand.Dispose()
         oOleDbCommand = Nothing
 
-        oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+        oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
         oOleDbconnection = Nothing
         Throw Err.GetException()
 

@@ -118,7 +118,7 @@ Public Class AfterLoginLeft
 
             ' The connection is closed before the rows are read. The filled DataSet is
             ' disconnected, so reading it needs no open connection.
-            oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+            oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
             oOleDbconnection = Nothing
 
             Dim oDataRow As DataRow
@@ -131,7 +131,7 @@ Public Class AfterLoginLeft
         Exit Sub
 
 FinallyProc:
-        oGaldaRioFunctions.CloseSQLServerConnection(oOleDbconnection)
+        oGaldaRioFunctions.CloseOleDBConnection(oOleDbconnection)
         oOleDbconnection = Nothing
 
     End Sub

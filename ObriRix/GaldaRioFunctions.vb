@@ -95,7 +95,7 @@ Public Class GaldaRioFunctions
         da.Fill(ds)
         da.Dispose()
         da = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         sEncryptedWord = ""
@@ -120,7 +120,7 @@ ErrHand:
             da.Dispose()
             da = Nothing
         End If
-        If Not cn Is Nothing Then CloseSQLServerConnection(cn)
+        If Not cn Is Nothing Then CloseOleDBConnection(cn)
         cn = Nothing
 
         Return bSuccessful
@@ -296,7 +296,7 @@ ErrHand:
                 da = Nothing
                 comm.Dispose()
                 comm = Nothing
-                CloseSQLServerConnection(cn)
+                CloseOleDBConnection(cn)
                 cn = Nothing
                 For Each dr In ds.Tables(0).Rows
                     sSystemDateTime = dr(0)
@@ -396,10 +396,10 @@ ErrHand:
         End If
     End Function
 
-    Public Sub CloseSQLServerConnection(ByRef sConnection As OleDbConnection)
-        If Not (sConnection.State = System.Data.ConnectionState.Closed) Then
-            sConnection.Close()
-            sConnection.Dispose()
+    Public Sub CloseOleDBConnection(ByRef oConnection As OleDbConnection)
+        If Not (oConnection.State = System.Data.ConnectionState.Closed) Then
+            oConnection.Close()
+            oConnection.Dispose()
         End If
     End Sub
 
@@ -430,7 +430,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -461,7 +461,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -492,7 +492,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -519,7 +519,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -546,7 +546,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -576,7 +576,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         sSecurityUserDetails = ""
@@ -611,7 +611,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         lSecurityUserID = 0
@@ -651,7 +651,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -919,14 +919,14 @@ ErrHand:
             ds = New DataSet
             da.Fill(ds)
         Catch
-            CloseSQLServerConnection(cn)
+            CloseOleDBConnection(cn)
             Throw
         End Try
         da.Dispose()
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds
@@ -971,7 +971,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         sOutboundURL = ""
@@ -1006,7 +1006,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         sOutboundEmail = ""
@@ -1047,7 +1047,7 @@ ErrHand:
 
         cmd.Dispose()
         cmd = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
     End Sub
@@ -1099,7 +1099,7 @@ ErrHand:
         da = Nothing
         comm.Dispose()
         comm = Nothing
-        CloseSQLServerConnection(cn)
+        CloseOleDBConnection(cn)
         cn = Nothing
 
         Return ds

@@ -50,7 +50,7 @@ Public Class SMSBrowse
         Try
             objAdpt.Fill(dsData)
         Catch
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             Throw
         End Try
 
@@ -58,7 +58,7 @@ Public Class SMSBrowse
         objAdpt = Nothing
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
 
         Return dsData

@@ -30,7 +30,7 @@ Public Class SecurityUserAccountBrowse
         Try
             cmUpdate.ExecuteNonQuery()
         Catch
-            objFunc.CloseSQLServerConnection(cn)
+            objFunc.CloseOleDBConnection(cn)
             Throw
         End Try
 
@@ -39,7 +39,7 @@ Public Class SecurityUserAccountBrowse
         cmUpdate = Nothing
 
         'Close the Connection
-        objFunc.CloseSQLServerConnection(cn)
+        objFunc.CloseOleDBConnection(cn)
         cn = Nothing
 
     End Sub
@@ -95,7 +95,7 @@ Public Class SecurityUserAccountBrowse
         Try
             da.Fill(ds)
         Catch
-            objFunc.CloseSQLServerConnection(cn)
+            objFunc.CloseOleDBConnection(cn)
             Throw
         End Try
 
@@ -106,7 +106,7 @@ Public Class SecurityUserAccountBrowse
         cm = Nothing
 
         'Close the Connection
-        objFunc.CloseSQLServerConnection(cn)
+        objFunc.CloseOleDBConnection(cn)
         cn = Nothing
 
         'Return Dataset

@@ -85,7 +85,7 @@ Public Class SecurityUserAccountDetail
         cmUpdate = Nothing
 
         'Close the Connection
-        objFunc.CloseSQLServerConnection(cn)
+        objFunc.CloseOleDBConnection(cn)
         cn = Nothing
 
         Exit Sub
@@ -96,7 +96,7 @@ PROC_ERR:
         cmUpdate = Nothing
 
         'Close the Connection
-        objFunc.CloseSQLServerConnection(cn)
+        objFunc.CloseOleDBConnection(cn)
         cn = Nothing
         Throw Err.GetException()
 

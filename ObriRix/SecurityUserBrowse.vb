@@ -30,7 +30,7 @@ Public Class SecurityUserBrowse
         Try
             cmUpdate.ExecuteNonQuery()
         Catch
-            objFunc.CloseSQLServerConnection(cn)
+            objFunc.CloseOleDBConnection(cn)
             Throw
         End Try
 
@@ -39,7 +39,7 @@ Public Class SecurityUserBrowse
         cmUpdate = Nothing
 
         'Close the Connection
-        objFunc.CloseSQLServerConnection(cn)
+        objFunc.CloseOleDBConnection(cn)
         cn = Nothing
 
     End Sub
@@ -111,7 +111,7 @@ Public Class SecurityUserBrowse
         Try
             da.Fill(ds)
         Catch
-            objFunc.CloseSQLServerConnection(cn)
+            objFunc.CloseOleDBConnection(cn)
             Throw
         End Try
 
@@ -122,7 +122,7 @@ Public Class SecurityUserBrowse
         cm = Nothing
 
         'Close the Connection
-        objFunc.CloseSQLServerConnection(cn)
+        objFunc.CloseOleDBConnection(cn)
         cn = Nothing
 
         'Return Dataset

@@ -108,7 +108,7 @@ Public Class SecurityUserChangePassword
             '
             ' Load the data for the client
             '
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
             ' If no row matches, all four fields keep their previous values.
@@ -130,7 +130,7 @@ Public Class SecurityUserChangePassword
         Exit Sub
 
 EndWithError:
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 
@@ -173,7 +173,7 @@ EndWithError:
             objCmd.ExecuteNonQuery()
             objCmd.Dispose()
             objCmd = Nothing
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
         End If
@@ -186,7 +186,7 @@ EndWithError:
 EndWithError:
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 

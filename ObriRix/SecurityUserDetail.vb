@@ -136,7 +136,7 @@ Public Class SecurityUserDetail
             '
             ' Load the data for the client
             '
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
             ' If no row matches, every field keeps its previous value. If more than one row
@@ -159,7 +159,7 @@ Public Class SecurityUserDetail
         Exit Sub
 
 EndWithError:
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Exit Sub
 
@@ -223,7 +223,7 @@ EndWithError:
             objCmd.ExecuteNonQuery()
             objCmd.Dispose()
             objCmd = Nothing
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
         End If
@@ -236,7 +236,7 @@ EndWithError:
 EndWithError:
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 
@@ -284,7 +284,7 @@ EndWithError:
             objCmd.ExecuteNonQuery()
             objCmd.Dispose()
             objCmd = Nothing
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
         End If
@@ -297,7 +297,7 @@ EndWithError:
 EndWithError:
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 

@@ -33,13 +33,13 @@ Public Class SecurityUserTwoWayAccountBrowse
         Try
             objCmd.ExecuteNonQuery()
         Catch
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             Throw
         End Try
         objCmd.Dispose()
         objCmd = Nothing
 
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
 
     End Sub
@@ -103,7 +103,7 @@ Public Class SecurityUserTwoWayAccountBrowse
         Try
             objAdpt.Fill(dsData)
         Catch
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             Throw
         End Try
 
@@ -111,7 +111,7 @@ Public Class SecurityUserTwoWayAccountBrowse
         objAdpt = Nothing
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
 
         Return dsData

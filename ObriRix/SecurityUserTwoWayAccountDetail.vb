@@ -80,7 +80,7 @@ Public Class SecurityUserTwoWayAccountDetail
             objCmd.ExecuteNonQuery()
             objCmd.Dispose()
             objCmd = Nothing
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
         End If
@@ -93,7 +93,7 @@ Public Class SecurityUserTwoWayAccountDetail
 EndWithError:
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 

@@ -34,13 +34,13 @@ Public Class TwoWayAccountBrowse
         Try
             objCmd.ExecuteNonQuery()
         Catch
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             Throw
         End Try
         objCmd.Dispose()
         objCmd = Nothing
 
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
 
     End Sub
@@ -133,7 +133,7 @@ Public Class TwoWayAccountBrowse
         Try
             objAdpt.Fill(dsData)
         Catch
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             Throw
         End Try
 
@@ -141,7 +141,7 @@ Public Class TwoWayAccountBrowse
         objAdpt = Nothing
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
 
         Return dsData

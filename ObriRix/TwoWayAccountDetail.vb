@@ -141,7 +141,7 @@ Public Class TwoWayAccountDetail
             '
             ' Load the data for the client
             '
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
             ' If no row matches, every field keeps its previous value.
@@ -164,7 +164,7 @@ Public Class TwoWayAccountDetail
         Exit Sub
 
 EndWithError:
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Exit Sub
 
@@ -225,7 +225,7 @@ EndWithError:
             objCmd.ExecuteNonQuery()
             objCmd.Dispose()
             objCmd = Nothing
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
         End If
@@ -238,7 +238,7 @@ EndWithError:
 EndWithError:
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 
@@ -291,7 +291,7 @@ EndWithError:
             objCmd.ExecuteNonQuery()
             objCmd.Dispose()
             objCmd = Nothing
-            objFunc.CloseSQLServerConnection(objConn)
+            objFunc.CloseOleDBConnection(objConn)
             objConn = Nothing
 
         End If
@@ -304,7 +304,7 @@ EndWithError:
 EndWithError:
         objCmd.Dispose()
         objCmd = Nothing
-        objFunc.CloseSQLServerConnection(objConn)
+        objFunc.CloseOleDBConnection(objConn)
         objConn = Nothing
         Throw Err.GetException()
 
